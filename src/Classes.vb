@@ -1,0 +1,533 @@
+Imports System.ComponentModel
+Imports System.Drawing.Drawing2D
+Imports System.Text
+Imports System.Windows.Forms.Design
+
+Friend NotInheritable Class Palette
+    Public Shared Function SuccessGreen() As Color
+        Return Color.FromArgb(99, 191, 105)
+    End Function
+    Public Shared Function SlateMid() As Color
+        Return Color.FromArgb(66, 79, 90)
+    End Function
+    Public Shared Function SlateDark() As Color
+        Return Color.FromArgb(52, 63, 72)
+    End Function
+    Public Shared Function SlateLight() As Color
+        Return Color.FromArgb(94, 105, 114)
+    End Function
+    Public Shared Function GrayPale() As Color
+        Return Color.FromArgb(242, 242, 242)
+    End Function
+    Public Shared Function GrayLight() As Color
+        Return Color.FromArgb(193, 193, 193)
+    End Function
+    ''' <summary>
+    ''' This has the same value as GrayNeutral.
+    ''' </summary>
+    Public Shared Function GrayMid() As Color
+        Return Color.FromArgb(130, 130, 130)
+    End Function
+    Public Shared Function White() As Color
+        Return Color.FromArgb(255, 255, 255)
+    End Function
+    Public Shared Function WarmBlack() As Color
+        Return Color.FromArgb(27, 19, 17)
+    End Function
+    Public Shared Function NearWhite() As Color
+        Return Color.FromArgb(250, 250, 250)
+    End Function
+    Public Shared Function OffWhite() As Color
+        Return Color.FromArgb(254, 254, 254)
+    End Function
+    Public Shared Function MaroonDarkest() As Color
+        Return Color.FromArgb(33, 2, 5)
+    End Function
+    Public Shared Function RedBright() As Color
+        Return Color.FromArgb(217, 15, 32)
+    End Function
+    Public Shared Function MaroonDark() As Color
+        Return Color.FromArgb(141, 10, 21)
+    End Function
+    Public Shared Function RedVivid() As Color
+        Return Color.FromArgb(255, 17, 37)
+    End Function
+    Public Shared Function MaroonShade() As Color
+        Return Color.FromArgb(76, 5, 11)
+    End Function
+    Public Shared Function RedDeep() As Color
+        Return Color.FromArgb(175, 1, 15)
+    End Function
+    Public Shared Function MaroonDeep() As Color
+        Return Color.FromArgb(65, 5, 10)
+    End Function
+    Public Shared Function GrayNeutral() As Color
+        Return Color.FromArgb(130, 130, 130)
+    End Function
+    Public Shared Function Charcoal() As Color
+        Return Color.FromArgb(51, 51, 51)
+    End Function
+    Public Shared Function NearBlack() As Color
+        Return Color.FromArgb(20, 20, 20)
+    End Function
+    Public Shared Function RedCoral() As Color
+        Return Color.FromArgb(232, 17, 35)
+    End Function
+    Public Shared Function RedBrick() As Color
+        Return Color.FromArgb(165, 13, 28)
+    End Function
+    Public Shared Function BrownDark() As Color
+        Return Color.FromArgb(44, 33, 29)
+    End Function
+    Public Shared Function SkyBlue() As Color
+        Return Color.FromArgb(130, 230, 255)
+    End Function
+End Class
+
+Friend MustInherit Class FlatLabelBase
+    Inherits Label
+    Private _binder As NativeBinder
+    Private _border As BorderStyle
+    Private _style As FlatStyle
+    Private _highlighted As Boolean
+    Public MustOverride Sub DrawContent(ByVal args As TextPaintArgs)
+    Public Sub New()
+        MyBase.UseCompatibleTextRendering = False
+        _binder = New NativeBinder(Me)
+        ' Opaque together with AllPaintingInWmPaint skips background erasing. DrawContent must
+        ' fill the whole area, or stale pixels show through.
+        Dim styles As ControlStyles = ControlStyles.AllPaintingInWmPaint Or ControlStyles.UserPaint Or ControlStyles.Opaque Or ControlStyles.OptimizedDoubleBuffer
+        MyBase.SetStyle(styles, True)
+    End Sub
+    ''' <summary>
+    ''' This is hidden from the designer and not serialized. Setting it does not repaint by itself.
+    ''' </summary>
+    <Browsable(False)>
+    <EditorBrowsable(EditorBrowsableState.Never)>
+    <Bindable(False)>
+    <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
+    Public Property Border As BorderStyle
+        Get
+            Return _border
+        End Get
+        Set(ByVal value As BorderStyle)
+            _border = value
+        End Set
+    End Property
+    <Browsable(False)>
+    <Bindable(False)>
+    <EditorBrowsable(EditorBrowsableState.Never)>
+    <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
+    Public Property Style As FlatStyle
+        Get
+            Return _style
+        End Get
+        Set(ByVal value As FlatStyle)
+            _style = value
+        End Set
+    End Property
+    <EditorBrowsable(EditorBrowsableState.Never)>
+    <Browsable(False)>
+    <Bindable(False)>
+    <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
+    Public Property Highlighted As Boolean
+        Get
+            Return _highlighted
+        End Get
+        Set(ByVal Value As Boolean)
+            _highlighted = Value
+        End Set
+    End Property
+    ''' <summary>
+    ''' This is sealed so subclasses paint only through DrawContent and always get the layout
+    ''' computed here.
+    ''' </summary>
+    Protected NotOverridable Overrides Sub OnPaint(ByVal e As PaintEventArgs)
+        Dim rect As Rectangle = GetClientArea()
+        ' This stays Rectangle.Empty when there is no Image. DrawContent must treat an empty
+        ' rectangle as "no image".
+        Dim empty As Rectangle = Rectangle.Empty
+        ' Flags are mapped from the size inside the padding. With size 100x20 and padding 4 on
+        ' every side, that is 92x12.
+        Dim flags As TextFormatFlags = _binder.MapTextFlags(Size - Padding.Size)
+        If Not Image Is Nothing Then
+            empty = _binder.MapImageLayout(Image, rect, _binder.MapAlignment(ImageAlign))
+        End If
+        Dim pEvent As New TextPaintArgs(e.Graphics, empty, rect, flags)
+        DrawContent(pEvent)
+    End Sub
+    Private Function GetClientArea() As Rectangle
+        ' Nothing is clamped here, so padding wider than the control gives a negative width.
+        Return New Rectangle(Padding.Left, Padding.Top, Width - Padding.Left - Padding.Right, Height - Padding.Top - Padding.Bottom)
+    End Function
+End Class
+
+Friend NotInheritable Class SelectionRulesDesigner
+    Inherits ControlDesigner
+    Public Overrides ReadOnly Property SelectionRules As SelectionRules
+        Get
+            ' Top and bottom handles are left out, so height cannot be dragged in the designer.
+            Return System.Windows.Forms.Design.SelectionRules.Moveable Or System.Windows.Forms.Design.SelectionRules.LeftSizeable Or System.Windows.Forms.Design.SelectionRules.RightSizeable
+        End Get
+    End Property
+End Class
+
+Friend MustInherit Class FlatGroupBoxBase
+    Inherits GroupBox
+    Private _showBorder As Boolean
+    Private _style As FlatStyle
+    Public MustOverride Sub DrawContent(ByVal args As GroupBoxPaintEventArgs)
+    Public Sub New()
+        MyBase.UseCompatibleTextRendering = False
+        Dim styles As ControlStyles = ControlStyles.AllPaintingInWmPaint Or ControlStyles.UserPaint Or ControlStyles.Opaque Or ControlStyles.OptimizedDoubleBuffer
+        MyBase.SetStyle(styles, True)
+    End Sub
+    <Bindable(False)>
+    <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
+    <EditorBrowsable(EditorBrowsableState.Never)>
+    <Browsable(False)>
+    Public Property ShowBorder As Boolean
+        Get
+            Return _showBorder
+        End Get
+        Set(ByVal value As Boolean)
+            _showBorder = value
+        End Set
+    End Property
+    <EditorBrowsable(EditorBrowsableState.Never)>
+    <Bindable(False)>
+    <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
+    <Browsable(False)>
+    Public Property Style As FlatStyle
+        Get
+            Return _style
+        End Get
+        Set(ByVal value As FlatStyle)
+            _style = value
+        End Set
+    End Property
+    ''' <summary>
+    ''' The base runs first so the handle exists. This repeats every time the handle is recreated.
+    ''' </summary>
+    Protected Overrides Sub OnHandleCreated(ByVal e As EventArgs)
+        MyBase.OnHandleCreated(e)
+        NativeMethods.SetWindowTheme(Handle, Nothing, String.Empty)
+    End Sub
+    Protected NotOverridable Overrides Sub OnPaint(ByVal e As PaintEventArgs)
+        Dim flags As TextFormatFlags = GetTextFormatFlags()
+        Dim textRect As Rectangle = MeasureTextBounds(e.Graphics, flags)
+        Dim contentRect As Rectangle = GetHeaderBounds()
+        Dim pEvent As New GroupBoxPaintEventArgs(e.Graphics, flags, textRect, contentRect)
+        DrawContent(pEvent)
+    End Sub
+    Private Function GetTextFormatFlags() As TextFormatFlags
+        Dim flags As TextFormatFlags = TextFormatFlags.WordBreak Or TextFormatFlags.TextBoxControl Or TextFormatFlags.PreserveGraphicsClipping Or TextFormatFlags.PreserveGraphicsTranslateTransform
+        If ShowKeyboardCues Then
+            flags = flags Or TextFormatFlags.HidePrefix
+        End If
+        ' Right-to-left text is also right-aligned. MeasureTextBounds reads the Right flag to
+        ' place it.
+        If RightToLeft = System.Windows.Forms.RightToLeft.Yes Then
+            flags = flags Or TextFormatFlags.RightToLeft Or TextFormatFlags.Right
+        End If
+        Return flags
+    End Function
+    Private Function MeasureTextBounds(ByVal target As Graphics, ByVal flags As TextFormatFlags) As Rectangle
+        ' Text wraps within Width minus 14, a 7-pixel margin on each side. For example, a width of
+        ' 200 wraps at 186.
+        Dim bounds As New Rectangle(0, 0, Width - 14, Height)
+        Dim proposedSize As Size = TextRenderer.MeasureText(target, Text, Font, bounds.Size, flags)
+        bounds.Width = proposedSize.Width
+        bounds.Height = proposedSize.Height
+        ' Both alignments leave 6 pixels at the edge. With width 200 and text 50 wide, X is 144
+        ' and the text ends at 194.
+        If (flags And TextFormatFlags.Right) = TextFormatFlags.Right Then
+            bounds.X = Width - bounds.Width - 7 + 1
+        Else
+            bounds.X += 6
+        End If
+        Return bounds
+    End Function
+    Private Function GetHeaderBounds() As Rectangle
+        ' The header strip is one font line tall and spans the full width.
+        Return New Rectangle(0, 0, Width, FontHeight)
+    End Function
+End Class
+
+Friend NotInheritable Class FlatButton
+    Inherits OwnerDrawComboBox
+    Public Overrides Sub Draw(ByVal e As DrawTextArgs)
+        e.GetGraphics().Clear(BackColor)
+        ' The path uses Width-1 and Height-1 so the right and bottom border strokes land inside
+        ' the control.
+        Dim graphic As GraphicsPath = RoundedPathFactory.CreateRoundedPath(CType(New Rectangle(0, 0, Width - 1, Height - 1), RectangleF), 1.0F, CornerFlags.All)
+        ' The clip keeps the fills inside the rounded shape.
+        e.GetGraphics().SetClip(graphic)
+        If Enabled Then
+            DrawEnabled(e)
+        Else
+            DrawDisabled(e)
+        End If
+        ' The clip is reset before the border is drawn, so the outline itself is not trimmed.
+        e.GetGraphics().ResetClip()
+        ' Antialiasing is set only after the fills, so it affects just the border path.
+        e.GetGraphics().SmoothingMode = SmoothingMode.AntiAlias
+        If Focused Then
+            e.GetGraphics().DrawPath(PenPalette.GetPen09(), graphic)
+        Else
+            e.GetGraphics().DrawPath(PenPalette.GetPen11(), graphic)
+        End If
+        graphic.Dispose()
+    End Sub
+    Private Sub DrawEnabled(ByVal e As DrawTextArgs)
+        e.GetGraphics().Clear(ThemeColors.DeepNight())
+        Dim vpath As Rectangle = e.GetBounds()
+        ' Inflate insets every side by 3. Resetting X then keeps the left edge, leaving a 3-pixel
+        ' inset top and bottom and 6 pixels on the right. Bounds 0,0,100,20 become 0,3,94,14.
+        vpath.Inflate(-3, -3)
+        Dim ccontent As Rectangle = e.GetBounds()
+        vpath.X = ccontent.X
+        Dim textRect As Rectangle = e.GetClipBounds()
+        ' The text gets 5 pixels of inset on each side.
+        textRect.X += 5
+        textRect.Width -= 10
+        IconPainter.DrawThinArrow(e.GetGraphics(), vpath, ArrowDirection.Down, ForeColor)
+        TextRenderer.DrawText(e.GetGraphics(), Text, Font, textRect, ForeColor, e.GetFormatFlags())
+    End Sub
+    Private Sub DrawDisabled(ByVal e As DrawTextArgs)
+        e.GetGraphics().Clear(ThemeColors.NightBlack())
+        Dim vpath As Rectangle = e.GetBounds()
+        ' This uses the same arrow geometry as the enabled state, so switching Enabled does not
+        ' move the arrow.
+        vpath.Inflate(-3, -3)
+        Dim ccontent As Rectangle = e.GetBounds()
+        vpath.X = ccontent.X
+        Dim textRect As Rectangle = e.GetClipBounds()
+        textRect.X += 5
+        textRect.Width -= 10
+        IconPainter.DrawThinArrow(e.GetGraphics(), vpath, ArrowDirection.Down, ThemeColors.NeutralGray())
+        TextRenderer.DrawText(e.GetGraphics(), Text, Font, textRect, ThemeColors.NeutralGray(), e.GetFormatFlags())
+    End Sub
+    Public Overrides Sub Draw(ByVal e As ComboItemDrawArgs)
+        If e.IsSelected() Then
+            e.Graphics().FillRectangle(BrushPalette.GetBrush09(), e.Bounds())
+        Else
+            e.Graphics().FillRectangle(BrushPalette.GetBrush15(), e.Bounds())
+        End If
+        ' Item text is always OffWhite. Only the background shows the selection.
+        TextRenderer.DrawText(e.Graphics(), e.Text(), Font, e.Bounds(), ThemeColors.OffWhite(), e.TextFlags())
+    End Sub
+End Class
+
+''' <summary>
+''' This is a mutable structure. A setter called on a copy, such as one read from a list element or
+''' a property, changes only that copy.
+''' </summary>
+Public Structure LookupKey
+    Implements IEquatable(Of LookupKey)
+    Private _scope As UpdatePhase
+    Private _name As String
+    Private _version As Integer?
+    Private _offset As Long?
+    Private _size As Long?
+    Public Sub New(ByVal scope As UpdatePhase, ByVal name As String, Optional ByVal version As Integer? = Nothing, Optional ByVal offset As Long? = Nothing, Optional ByVal size As Long? = Nothing)
+        _scope = scope
+        _name = name
+        _version = version
+        _offset = offset
+        _size = size
+    End Sub
+    Public Function Scope() As UpdatePhase
+        Return _scope
+    End Function
+    Public Sub SetScope(ByVal value As UpdatePhase)
+        _scope = value
+    End Sub
+    Public Function Name() As String
+        Return _name
+    End Function
+    Public Sub SetName(ByVal value As String)
+        _name = value
+    End Sub
+    Public Function Version() As Integer?
+        Return _version
+    End Function
+    Public Sub SetOffset(ByVal value As Integer?)
+        _version = value
+    End Sub
+    Public Function Offset() As Long?
+        Return _offset
+    End Function
+    Public Sub SetOffset(ByVal value As Long?)
+        _offset = value
+    End Sub
+    Public Function Size() As Long?
+        Return _size
+    End Function
+    Public Sub SetSize(ByVal value As Long?)
+        _size = value
+    End Sub
+    Public Overrides Function ToString() As String
+        Dim builder As New StringBuilder(ResourceStrings.GetString(1790377949))
+        builder.Append(ResourceStrings.GetString(1790377232))
+        ' PrintMembers always returns True, so a space always comes before the closing brace.
+        If PrintMembers(builder) Then
+            builder.Append(" "c)
+        End If
+        builder.Append("}"c)
+        Return builder.ToString()
+    End Function
+    Private Function PrintMembers(ByVal builder As StringBuilder) As Boolean
+        builder.Append(ResourceStrings.GetString(1790377974))
+        builder.Append(Scope().ToString())
+        builder.Append(ResourceStrings.GetString(1790377977))
+        builder.Append(Name())
+        builder.Append(ResourceStrings.GetString(1790377876))
+        ' An empty nullable prints as an empty string, not as a word.
+        builder.Append(Version().ToString())
+        builder.Append(ResourceStrings.GetString(1790377859))
+        builder.Append(Offset().ToString())
+        builder.Append(ResourceStrings.GetString(1790377894))
+        builder.Append(Size().ToString())
+        Return True
+    End Function
+    ''' <summary>
+    ''' Both operators go through Equals, so they can never disagree with it.
+    ''' </summary>
+    Public Shared Operator <>(ByVal left As LookupKey, ByVal right As LookupKey) As Boolean
+        Return Not (left = right)
+    End Operator
+    Public Shared Operator =(ByVal left As LookupKey, ByVal right As LookupKey) As Boolean
+        Return left.Equals(right)
+    End Operator
+    ''' <summary>
+    ''' This hashes exactly the five fields that Equals compares, so keys that are equal always hash
+    ''' the same. Changing a field of a key that is already stored in a dictionary or set loses that
+    ''' entry.
+    ''' </summary>
+    Public Overrides Function GetHashCode() As Integer
+        Dim hash As Integer = EqualityComparer(Of UpdatePhase).Default.GetHashCode(_scope)
+        hash = CombineHash(hash, EqualityComparer(Of String).Default.GetHashCode(_name))
+        hash = CombineHash(hash, EqualityComparer(Of Integer?).Default.GetHashCode(_version))
+        hash = CombineHash(hash, EqualityComparer(Of Long?).Default.GetHashCode(_offset))
+        hash = CombineHash(hash, EqualityComparer(Of Long?).Default.GetHashCode(_size))
+        Return hash
+    End Function
+    Private Shared Function CombineHash(ByVal hash As Integer, ByVal value As Integer) As Integer
+        ' The product is done in Long so that VB's overflow check on Integer cannot throw. The
+        ' mask keeps the low 32 bits. For example, hash 1 and value 0 give -1521134295, which
+        ' masks to 2773833001.
+        Dim combined As Long = (CLng(hash) * -1521134295L + value) And &HFFFFFFFFL
+        ' CInt throws for values above Integer.MaxValue, so the unsigned result is folded back to
+        ' signed. 2773833001 minus 2^32 gives -1521134295 again.
+        If combined > Integer.MaxValue Then
+            combined -= &H100000000L
+        End If
+        Return CInt(combined)
+    End Function
+    Public Overrides Function Equals(ByVal obj As Object) As Boolean
+        ' Nothing and any other type return False here and never throw.
+        If Not TypeOf obj Is LookupKey Then
+            Return False
+        End If
+        Return Equals(DirectCast(obj, LookupKey))
+    End Function
+    ''' <summary>
+    ''' A key matches only when all five fields match. Two Nothing names, or two empty nullable
+    ''' values, count as equal. An empty value never equals one that has a value.
+    ''' </summary>
+    Public Overloads Function Equals(ByVal other As LookupKey) As Boolean Implements IEquatable(Of LookupKey).Equals
+        If Not EqualityComparer(Of UpdatePhase).Default.Equals(_scope, other._scope) Then
+            Return False
+        End If
+        If Not EqualityComparer(Of String).Default.Equals(_name, other._name) Then
+            Return False
+        End If
+        If EqualityComparer(Of Integer?).Default.Equals(_version, other._version) AndAlso EqualityComparer(Of Long?).Default.Equals(_offset, other._offset) Then
+            Return EqualityComparer(Of Long?).Default.Equals(_size, other._size)
+        End If
+        Return False
+    End Function
+    ''' <summary>
+    ''' The out parameters follow the constructor order: phase, name, version, offset, size.
+    ''' </summary>
+    Public Sub Deconstruct(ByRef phase As UpdatePhase, ByRef keyName As String, ByRef keyVersion As Integer?, ByRef keyOffset As Long?, ByRef keySize As Long?)
+        phase = Me.Scope()
+        keyName = Me.Name()
+        keyVersion = Me.Version()
+        keyOffset = Me.Offset()
+        keySize = Me.Size()
+    End Sub
+End Structure
+
+<EditorBrowsable(EditorBrowsableState.Advanced)>
+Friend NotInheritable Class ButtonPaintEventArgs
+    Inherits EventArgs
+    Private _graphics As Graphics
+    Private _owner As ItemState
+    Private _indices As Integer()
+    Private _contentBounds As Rectangle
+    Private _borderBounds As Rectangle
+    Private _textBounds As Rectangle
+    Public Sub New(ByVal target As Graphics, ByVal owner As ItemState, ByVal indices As Integer(), ByVal contentBounds As Rectangle, ByVal borderBounds As Rectangle, ByVal textBounds As Rectangle)
+        _graphics = target
+        _owner = owner
+        _indices = indices
+        _contentBounds = contentBounds
+        _borderBounds = borderBounds
+        _textBounds = textBounds
+    End Sub
+    Public Function Graphics() As Graphics
+        Return _graphics
+    End Function
+    Public Function Owner() As ItemState
+        Return _owner
+    End Function
+    ''' <summary>
+    ''' This returns the stored array itself, not a copy, so changes made through it are seen by
+    ''' every holder.
+    ''' </summary>
+    Public Function Indices() As Integer()
+        Return _indices
+    End Function
+    Public Function ContentBounds() As Rectangle
+        Return _contentBounds
+    End Function
+    Public Function BorderBounds() As Rectangle
+        Return _borderBounds
+    End Function
+    Public Function TextBounds() As Rectangle
+        Return _textBounds
+    End Function
+End Class
+
+<EditorBrowsable(EditorBrowsableState.Advanced)>
+Friend NotInheritable Class GroupBoxPaintEventArgs
+    Inherits EventArgs
+    Private _graphics As Graphics
+    Private _bounds As Rectangle
+    Private _textBounds As Rectangle
+    Private _flags As TextFormatFlags
+    ''' <summary>
+    ''' The order is flags, textBounds, then bounds. OnPaint passes the measured text first and the
+    ''' header strip second.
+    ''' </summary>
+    Public Sub New(ByVal target As Graphics, ByVal flags As TextFormatFlags, ByVal textBounds As Rectangle, ByVal bounds As Rectangle)
+        _graphics = target
+        _bounds = bounds
+        _textBounds = textBounds
+        _flags = flags
+    End Sub
+    Public Function Graphics() As Graphics
+        Return _graphics
+    End Function
+    Public Function Bounds() As Rectangle
+        Return _bounds
+    End Function
+    Public Function TextBounds() As Rectangle
+        Return _textBounds
+    End Function
+    Public Function Flags() As TextFormatFlags
+        Return _flags
+    End Function
+End Class

@@ -1,0 +1,427 @@
+Imports System.ComponentModel
+
+#Region "TextRenderEventArgs"
+
+''' <summary>
+''' Immutable carrier for one text render pass; every value is fixed in the constructor and only
+''' exposed through getters.
+''' </summary>
+<EditorBrowsable(EditorBrowsableState.Advanced)>
+Friend NotInheritable Class TextRenderEventArgs
+	Inherits EventArgs
+
+	Public Sub New(graphics As Graphics, bounds As Rectangle, imageBounds As Rectangle, textBounds As Rectangle, checkBounds As Rectangle, textFlags As TextFormatFlags, measureFlags As TextFormatFlags, font As Font, shortcutFont As Font, text As String)
+		Me.graphicsValue = graphics
+		Me.boundsValue = bounds
+		Me.imageBoundsValue = imageBounds
+		Me.textBoundsValue = textBounds
+		Me.checkBoundsValue = checkBounds
+
+		Me.textFlagsValue = textFlags
+		Me.measureFlagsValue = measureFlags
+		Me.fontValue = font
+		Me.shortcutFontValue = shortcutFont
+		Me.textValue = text
+	End Sub
+
+	Public Function GetGraphics() As Graphics
+		Return Me.graphicsValue
+	End Function
+
+	Public Function GetBounds() As Rectangle
+		Return Me.boundsValue
+	End Function
+
+	Public Function GetImageBounds() As Rectangle
+		Return Me.imageBoundsValue
+	End Function
+
+	Public Function GetTextBounds() As Rectangle
+		Return Me.textBoundsValue
+	End Function
+
+	Public Function GetCheckBounds() As Rectangle
+		Return Me.checkBoundsValue
+	End Function
+
+	Public Function GetTextFlags() As TextFormatFlags
+		Return Me.textFlagsValue
+	End Function
+
+	Public Function GetMeasureFlags() As TextFormatFlags
+		Return Me.measureFlagsValue
+	End Function
+
+	Public Function GetFont() As Font
+		Return Me.fontValue
+	End Function
+
+	Public Function GetShortcutFont() As Font
+		Return Me.shortcutFontValue
+	End Function
+
+	Public Function GetText() As String
+		Return Me.textValue
+	End Function
+
+#Region "Privates"
+
+	Private graphicsValue As Graphics
+	Private boundsValue, imageBoundsValue, textBoundsValue, checkBoundsValue As Rectangle
+	Private textFlagsValue, measureFlagsValue As TextFormatFlags
+	Private fontValue, shortcutFontValue As Font
+	Private textValue As String
+
+#End Region
+End Class
+
+#End Region
+
+''' <summary>
+''' Subclasses supply all painting through the MustOverride members; this class owns layout, hover
+''' and click handling, and the drop-down menus.
+''' </summary>
+Friend MustInherit Class CustomMenuStripBase
+	Inherits TabSelectorControl
+
+#Region "Privates"
+
+	Private itemPadding As Padding
+	Private dropDownItemPadding As Padding
+	Private textFlags As TextFormatFlags
+	Private dropDownOffset As Point
+
+#End Region
+
+	Public MustOverride Sub PaintBackground(e As ToolStripRenderEventArgs)
+	Public MustOverride Sub PaintBorder(e As ToolStripRenderEventArgs)
+	Public MustOverride Sub PaintGrip(e As ToolStripRenderEventArgs)
+	Public MustOverride Sub PaintItemImage(e As ToolStripItemImageRenderEventArgs)
+	Public MustOverride Sub PaintItemText(e As ToolStripItemTextRenderEventArgs)
+	Public MustOverride Sub PaintItem(e As ToolStripItemRenderEventArgs)
+	Public MustOverride Sub PaintContent(e As PaintEventArgs)
+	Public MustOverride Sub PaintOverlay(e As PaintEventArgs)
+	Public MustOverride Sub PaintMenuItem(e As ItemPaintArgs)
+
+	''' <summary>
+	''' These defaults must stay equal to the values compared in the ShouldSerialize functions, or
+	''' the designer will write or omit the wrong properties.
+	''' </summary>
+	Public Sub New()
+		textFlags = TextFormatFlags.SingleLine Or TextFormatFlags.EndEllipsis
+		itemPadding = New Padding(7, 7, 7, 7)
+		dropDownItemPadding = New Padding(2, 2, 2, 2)
+		dropDownOffset = New Point(-1, 0)
+	End Sub
+
+#Region "Properties"
+
+	<Category("Layout")>
+	Public Shadows Property Items() As Point
+		Get
+			Return Me.dropDownOffset
+		End Get
+		Set(value As Point)
+			Me.dropDownOffset = value
+		End Set
+	End Property
+
+	<Category("Layout")>
+	Public Shadows Property Images() As Padding
+		Get
+			Return Me.itemPadding
+		End Get
+		Set(value As Padding)
+			itemPadding = value
+			' Padding changes each item's width and position, so layout is re-run at once.
+			MyBase.PerformLayout()
+		End Set
+	End Property
+
+	<Category("Layout")>
+	Public Shadows Property StateImages() As Padding
+		Get
+			Return Me.dropDownItemPadding
+		End Get
+		Set(value As Padding)
+			dropDownItemPadding = value
+			MyBase.PerformLayout()
+		End Set
+	End Property
+
+#End Region
+
+#Region "Implementation"
+
+#Region "Common"
+
+	''' <summary>
+	''' Order matters: content first, then every item, then the overlay on top. NotOverridable keeps
+	''' subclasses from changing it.
+	''' </summary>
+	Protected NotOverridable Overrides Sub OnPaint(e As PaintEventArgs)
+		PaintContent(e)
+		DrawAllNTBoxes(e.Graphics)
+		PaintOverlay(e)
+	End Sub
+
+	Private Sub DrawAllNTBoxes(g As Graphics)
+		For Each box As ConfigurableItem In MyBase.Items
+			Dim state As ItemState = box.GetItemState()
+
+			Dim args As New ItemPaintArgs(g, state, box, DirectCast(box, TabItemBase).GetContentBounds(), box.GetClientBounds(), box.GetClipBounds(), box.GetStripBounds(), textFlags)
+
+			' Draw
+			PaintMenuItem(args)
+		Next box
+	End Sub
+
+	''' <summary>
+	''' Bounds are recomputed before invalidating so the repaint uses the new positions.
+	''' </summary>
+	Protected Overrides Sub OnLayout(e As LayoutEventArgs)
+		MyBase.OnLayout(e)
+
+		' Calculate layout
+		UpdateLayout()
+
+		' Repaint
+		Invalidate()
+	End Sub
+
+	''' <summary>
+	''' Items are laid out left to right with no gaps. Width is text + image + check + left and
+	''' right padding, e.g. 40 + 16 + 14 + 7 + 7 = 84, so the next item starts 84 pixels further
+	''' right.
+	''' </summary>
+	Private Sub UpdateLayout()
+		Dim noIconSize As New Size(14, 14)
+		Dim x As Integer = 0
+
+		For Each box As ConfigurableItem In MyBase.Items
+			' Imagesize
+			Dim imgSize As Size = Size.Empty
+
+			' Textsize
+			Dim textSize As Size = TextRenderer.MeasureText(DirectCast(box, TabItemBase).Text, box.ResolveFont())
+
+			Dim checkWidth As Integer = 0
+			' When box.Text is set, a 14-pixel check area is reserved. Such items open a drop-down
+			' on click.
+			If box.Text Then
+				checkWidth = noIconSize.Width
+			End If
+
+			If DirectCast(box, TabItemBase).Image IsNot Nothing Then
+				imgSize = DirectCast(box, TabItemBase).Image.Size
+			End If
+
+			Dim totalWidth As Integer = textSize.Width + imgSize.Width + checkWidth
+
+			' Calculate bounds
+			Dim scrollControlArea As New Rectangle(x, 0, totalWidth + Me.Images.Right + Me.Images.Left, Height)
+			Dim paddingBounds As New Rectangle(scrollControlArea.X + Me.Images.Left, Me.Images.Top, scrollControlArea.Width - Me.Images.Left - Me.Images.Right, scrollControlArea.Height - Me.Images.Top - Me.Images.Bottom)
+
+			Dim iconBound As Rectangle = Rectangle.Empty, checkBound As Rectangle = Rectangle.Empty
+			Dim textXoffset As Integer = 0
+
+			' Icon
+			If MyBase.Images IsNot Nothing Then
+				' Vertically centred in the padded area: top + half its height - half the image
+				' height.
+				iconBound = New Rectangle(paddingBounds.X, paddingBounds.Y + paddingBounds.Height \ 2 - imgSize.Height \ 2, imgSize.Width, imgSize.Height)
+				textXoffset = iconBound.Right + 5
+			End If
+
+			' CheckMark
+			If box.Text Then
+				checkBound = New Rectangle(paddingBounds.Right - noIconSize.Width, paddingBounds.Y + paddingBounds.Height \ 2 - noIconSize.Height \ 2, noIconSize.Width, noIconSize.Height)
+			End If
+
+			' Text
+			Dim txtX As Integer = Math.Max(textXoffset, paddingBounds.X)
+			Dim textBound As New Rectangle(txtX, paddingBounds.Y + paddingBounds.Height \ 2 - textSize.Height \ 2, textSize.Width, textSize.Height)
+
+			' Set data
+			DirectCast(box, TabItemBase).SetContentBounds(scrollControlArea)
+			DirectCast(box, TabItemBase).SetStripBounds(textBound)
+			box.SetStripBounds(checkBound)
+			DirectCast(box, TabItemBase).SetClientBounds(iconBound)
+
+			x += scrollControlArea.Width
+		Next box
+	End Sub
+
+	Protected Overrides Sub OnMouseLeave(e As EventArgs)
+		MyBase.SetHoveredItem(Nothing)
+	End Sub
+
+	Protected Overrides Sub OnMouseMove(e As MouseEventArgs)
+		Dim box As ConfigurableItem = BoxContainingPoint(e.Location)
+
+		' Hidden items act like empty space and never show hover.
+		If box Is Nothing OrElse Not DirectCast(box, TabItemBase).Visible Then
+			MyBase.SetHoveredItem(Nothing)
+			Return
+		End If
+
+		MyBase.SetHoveredItem(box)
+	End Sub
+
+	Protected Overrides Sub OnMouseDown(e As MouseEventArgs)
+		Dim box As ConfigurableItem = BoxContainingPoint(e.Location)
+
+		If box Is Nothing Then
+			Return
+		End If
+		If Not DirectCast(box, TabItemBase).Visible Then
+			Return
+		End If
+
+		If box.Text Then
+			' If type is menu, toggle it
+			OpenDropDown(box)
+		Else
+			box.Tag = True
+		End If
+	End Sub
+
+#End Region
+
+#Region "Helper methods"
+
+	''' <summary>
+	''' The first item whose content bounds hold the point wins. Returns Nothing for gaps or points
+	''' past the last item.
+	''' </summary>
+	Private Function BoxContainingPoint(location As Point) As ConfigurableItem
+		For Each box As ConfigurableItem In MyBase.Items
+			If DirectCast(box, TabItemBase).GetContentBounds().Contains(location) Then
+				Return box
+			End If
+		Next box
+
+		Return Nothing
+	End Function
+
+	''' <summary>
+	''' Found by the designer through its name, so it must match the property name.
+	''' </summary>
+	Private Function ShouldSerializeItems() As Boolean
+		Return Not (Me.dropDownOffset = New Point(-1, 0))
+	End Function
+
+	Private Function ShouldSerializeImages() As Boolean
+		Return Not (Me.itemPadding = New Padding(7, 7, 7, 7))
+	End Function
+
+	Private Function ShouldSerializeStateImages() As Boolean
+		Return Not (Me.dropDownItemPadding = New Padding(2, 2, 2, 2))
+	End Function
+
+#End Region
+
+#Region "Drop-down"
+
+	Private Sub OpenDropDown(box As ConfigurableItem)
+		' An item with no children gets no menu and is not marked checked.
+		If box.Visible.Count = 0 Then
+			Return
+		End If ' No children
+
+		' Stays checked while the menu is open. The Closing handler clears it.
+		DirectCast(box, TabItemBase).SetChecked(True)
+		Dim m As DropDownMenu
+		' The menu is built once per item and cached, so handlers are attached only once and
+		' reopening adds no duplicates.
+		If box.GetStyle() Is Nothing Then
+			m = New DropDownMenu()
+			m.DropShadowEnabled = True
+			m.ShowCheckMargin = False
+			' Back-reference the handlers use to find the owning item.
+			m.Tag = box
+
+			AddHandler m.Closing, AddressOf dDropDown_Closing
+			AddHandler m.VisibleChanged, AddressOf dDropDown_VisibleChanged
+			AddHandler m.ItemClicked, AddressOf dDropDown_ItemClicked
+
+			m.M(New DropDownMenu.r(AddressOf PaintBackground))
+			m.M(New DropDownMenu.Z(AddressOf PaintBorder))
+			m.M(New DropDownMenu.ax(AddressOf PaintItem))
+			m.M(New DropDownMenu.aw(AddressOf PaintItem))
+
+			box.SetStyle(m)
+		Else
+			m = box.GetStyle()
+		End If
+
+		' Update items each time, because they may have changed
+		m.Font = box.ResolveFont()
+
+		' Rebuilt on every open in the same order as box.Visible, which ItemClicked relies on to
+		' map positions.
+		m.Items.Clear()
+
+		Dim showImageMargin As Boolean = False
+		For Each i As SurfaceBinder In box.Visible
+			Dim tsi As ToolStripItem = m.Items.Add(DirectCast(i, TabItemBase).Text)
+			tsi.Enabled = DirectCast(i, TabItemBase).Visible
+			tsi.Padding = Me.StateImages
+			tsi.Image = DirectCast(i, TabItemBase).Image
+
+			If DirectCast(i, TabItemBase).Image IsNot Nothing Then
+				showImageMargin = True
+			End If
+		Next i
+
+		' The image margin is shown only if at least one child has an image.
+		m.ShowImageMargin = showImageMargin
+
+		' At least 16 pixels wider than the item, e.g. an 84-pixel item gives a menu at least 100
+		' wide.
+		m.MinimumSize = New Size(DirectCast(box, TabItemBase).GetContentBounds().Width + 16, 0)
+
+		' Show
+		Dim p As New Point(DirectCast(box, TabItemBase).GetContentBounds().X + Me.dropDownOffset.X, DirectCast(box, TabItemBase).GetContentBounds().Bottom + Me.dropDownOffset.Y)
+		' Opens below the item's bottom-left corner, shifted by the offset. The default (-1, 0)
+		' moves it one pixel left.
+		m.Show(PointToScreen(p))
+	End Sub
+
+	Private Sub dDropDown_VisibleChanged(sender As Object, e As EventArgs)
+		Dim m As DropDownMenu = CType(sender, DropDownMenu)
+
+		If m.Visible Then
+			NativeMethods.M(m.Handle, 75, 4)
+		End If
+	End Sub
+
+	Private Sub dDropDown_Closing(sender As Object, e As ToolStripDropDownClosingEventArgs)
+		Dim m As DropDownMenu = CType(sender, DropDownMenu)
+
+		NativeMethods.M(m.Handle, 75, 65544)
+
+		DirectCast(CType(m.Tag, ConfigurableItem), TabItemBase).SetChecked(False)
+
+		' Post repaint, as items don't "unhover" otherwise
+		Invalidate()
+	End Sub
+
+	Private Sub dDropDown_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs)
+		Dim m As DropDownMenu = CType(sender, DropDownMenu)
+		Dim box As ConfigurableItem = CType(m.Tag, ConfigurableItem)
+
+		' The index in m.Items equals the child's index in box.Visible because both share the
+		' order set in OpenDropDown.
+		For i As Integer = 0 To m.Items.Count - 1
+			If m.Items(i) Is e.ClickedItem Then
+				box.Visible(i).ResumeLayout()
+				Exit For
+			End If
+		Next i
+	End Sub
+
+#End Region
+
+#End Region
+End Class

@@ -1,0 +1,31 @@
+''' <summary>
+''' A padded text box drawn as a rounded, filled outline with a 4-pixel inner padding.
+''' </summary>
+Friend NotInheritable Class RoundedPanel
+    Inherits PaddedTextBox
+
+    Public Sub New()
+        ForeColor = ThemeColors.SnowWhite()
+        BackColor = ThemeColors.DeepNight()
+        Dim newPadding As New System.Windows.Forms.Padding(4, 4, 4, 4)
+        InnerPadding = newPadding
+    End Sub
+
+    Public Overrides Sub PaintContent(ByVal g As GraphicsPaintArgs)
+        g.GetGraphics().Clear(BackColor)
+        ' Width - 1 and Height - 1 keep the stroked outline inside the client area.
+        Dim path As System.Drawing.Drawing2D.GraphicsPath = RoundedPathFactory.CreateRoundedPath(CType(New Rectangle(0, 0, Width - 1, Height - 1), RectangleF), 1.0F, CornerFlags.All)
+        g.GetGraphics().FillPath(BrushPalette.GetBrush15(), path)
+        ' Antialiasing is turned on after the fill, so it applies only to the outline.
+        g.GetGraphics().SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+
+        ' The pen depends on focus; the outline is redrawn on each paint.
+        If Focused Then
+            g.GetGraphics().DrawPath(PenPalette.GetPen09(), path)
+        Else
+            g.GetGraphics().DrawPath(PenPalette.GetPen11(), path)
+        End If
+
+        path.Dispose()
+    End Sub
+End Class
