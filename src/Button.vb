@@ -48,7 +48,7 @@ Friend MustInherit Class CustomFlatButtonBase : Inherits Button
     Protected Overrides Sub OnHandleCreated(e As EventArgs)
         MyBase.OnHandleCreated(e)
         ' Runs after the base call, so the handle it receives already exists.
-        NativeMethods.M(MyBase.Handle, Nothing, String.Empty)
+        NativeMethods.SetWindowTheme(MyBase.Handle, Nothing, String.Empty)
 
     End Sub
 

@@ -90,7 +90,7 @@ Friend MustInherit Class FlatLabelBase
     Private _border As BorderStyle
     Private _style As FlatStyle
     Private _highlighted As Boolean
-    Public MustOverride Sub DrawContent(ByVal args As TextPaintArgs)
+    Public MustOverride Sub DrawContent(ByVal args As TextRenderArgs)
     Public Sub New()
         MyBase.UseCompatibleTextRendering = False
         _binder = New NativeBinder(Me)
@@ -153,7 +153,7 @@ Friend MustInherit Class FlatLabelBase
         If Not Image Is Nothing Then
             empty = _binder.MapImageLayout(Image, rect, _binder.MapAlignment(ImageAlign))
         End If
-        Dim pEvent As New TextPaintArgs(e.Graphics, empty, rect, flags)
+        Dim pEvent As New TextRenderArgs(e.Graphics, ItemState.Normal, ClientRectangle, empty, rect, flags)
         DrawContent(pEvent)
     End Sub
     Private Function GetClientArea() As Rectangle

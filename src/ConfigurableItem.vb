@@ -13,6 +13,7 @@ Friend NotInheritable Class ConfigurableItem
     Private _clientBounds As Rectangle
     Private _stripBounds As Rectangle
     Private _style As DropDownMenu
+    Private Shadows ImageList As OwnedList
 
     ''' <summary>
     ''' These start as True to match the DefaultValue attributes, so the designer does not serialize
@@ -100,6 +101,30 @@ Friend NotInheritable Class ConfigurableItem
     Friend Sub SetChecked(ByVal value As Boolean)
         _isChecked = value
     End Sub
+
+    Friend ReadOnly Property HasChildren As Boolean
+        Get
+            Return ImageList.Count > 0
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The sub items are shown while the item is checked through SetChecked.
+    ''' </summary>
+    Friend ReadOnly Property IsExpanded As Boolean
+        Get
+            Return IsAttached()
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' True while the item is the host's selected item.
+    ''' </summary>
+    Friend ReadOnly Property IsHighlighted As Boolean
+        Get
+            Return MyBase.LayoutSuspended
+        End Get
+    End Property
 
     Friend Function GetStyle() As DropDownMenu
         Return _style

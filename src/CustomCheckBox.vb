@@ -220,7 +220,7 @@ Friend MustInherit Class CustomCheckBox
     Protected Overrides Sub OnHandleCreated(ByVal e As EventArgs)
         MyBase.OnHandleCreated(e)
         ' AutoSize is forced off again after this call, once the handle exists.
-        NativeMethods.M(Handle, Nothing, String.Empty)
+        NativeMethods.SetWindowTheme(Handle, Nothing, String.Empty)
         ' Re-applied here as well as in the constructor, so the control never auto-sizes after
         ' handle creation.
         MyBase.AutoSize = False

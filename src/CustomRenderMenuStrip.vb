@@ -14,19 +14,20 @@ Friend MustInherit Class CustomRenderMenuStrip
 		MyBase.New()
 
 		' Route every rendering step of the strip to the paint members below
-		Dim dispatcher As New RenderDispatcher()
+		Dim dispatcher As New CustomToolStripRenderer()
 		' Each handler registered here only forwards its arguments to one MustOverride member. A
 		' derived class therefore has to implement all nine paint members, even ones it leaves
-		' empty.
-		dispatcher.M(New RenderDispatcher.ToolStripRenderHandler(AddressOf OnRenderToolStripBackgroundHandler))
-		dispatcher.M(New RenderDispatcher.ToolStripBackgroundHandler(AddressOf OnRenderToolStripBorderHandler))
-		dispatcher.M(New RenderDispatcher.ToolStripGripHandler(AddressOf OnRenderOverflowHandler))
-		dispatcher.M(New RenderDispatcher.ImageRenderHandler(AddressOf OnRenderItemImageHandler))
-		dispatcher.M(New RenderDispatcher.ImageBackgroundHandler(AddressOf OnRenderItemImageBackgroundHandler))
-		dispatcher.M(New RenderDispatcher.TextRenderHandler(AddressOf OnRenderItemTextHandler))
-		dispatcher.M(New RenderDispatcher.ItemRenderHandler(AddressOf OnRenderItemBackgroundHandler))
-		dispatcher.M(New RenderDispatcher.ArrowRenderHandler(AddressOf OnRenderArrowHandler))
-		dispatcher.M(New RenderDispatcher.SeparatorRenderHandler(AddressOf OnRenderSeparatorHandler))
+		' empty. The check step goes to PaintItemImage, which draws the check glyph, and the image
+		' step to PaintItemImageBackground, which draws the item's image.
+		dispatcher.AddBackgroundRenderHandler(AddressOf OnRenderToolStripBackgroundHandler)
+		dispatcher.AddBorderRenderHandler(AddressOf OnRenderToolStripBorderHandler)
+		dispatcher.AddGripRenderHandler(AddressOf OnRenderOverflowHandler)
+		dispatcher.AddItemCheckRenderHandler(AddressOf OnRenderItemImageHandler)
+		dispatcher.AddItemImageRenderHandler(AddressOf OnRenderItemImageBackgroundHandler)
+		dispatcher.AddItemTextRenderHandler(AddressOf OnRenderItemTextHandler)
+		dispatcher.AddMenuItemBackgroundRenderHandler(AddressOf OnRenderItemBackgroundHandler)
+		dispatcher.AddArrowRenderHandler(AddressOf OnRenderArrowHandler)
+		dispatcher.AddSeparatorRenderHandler(AddressOf OnRenderSeparatorHandler)
 		' The renderer is set directly. The RenderMode and CustomRenderer declared below are
 		' separate auto-properties, so setting them through this type leaves this renderer in
 		' place.
@@ -61,7 +62,7 @@ Friend MustInherit Class CustomRenderMenuStrip
 		MyBase.OnHandleCreated(e)
 
 		' This runs after the base call, so Handle already refers to the created window.
-		NativeMethods.M(Handle, Nothing, String.Empty)
+		NativeMethods.SetWindowTheme(Handle, Nothing, String.Empty)
 	End Sub
 
 	''' <summary>

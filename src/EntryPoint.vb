@@ -4,7 +4,7 @@ Friend Module EntryPoint
     ''' Windows Forms needs a single-threaded apartment on the UI thread.
     ''' </summary>
     <STAThread>
-    Private Sub Main(args As String())
+    Friend Sub Main(args As String())
         Program.Main(args)
 
     End Sub

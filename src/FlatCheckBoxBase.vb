@@ -70,7 +70,7 @@ Friend MustInherit Class FlatCheckBoxBase
 #Region " Flat Style Painting "
 
     Protected Overrides Sub OnHandleCreated(ByVal e As EventArgs)
-        MyBase.OnHandleCreated(e) : NativeMethods.M(MyBase.Handle, Nothing, String.Empty)
+        MyBase.OnHandleCreated(e) : NativeMethods.SetWindowTheme(MyBase.Handle, Nothing, String.Empty)
 
     End Sub
 

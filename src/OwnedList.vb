@@ -2,6 +2,7 @@ Partial Friend NotInheritable Class OwnedList
     Implements IList
 
     Private items As New List(Of SurfaceBinder)
+    Private hx As ConfigurableItem
 
 #Region "IList stuff for WinForms Controls"
     Public ReadOnly Property Count As Integer Implements ICollection.Count

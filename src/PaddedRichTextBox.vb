@@ -7,7 +7,7 @@ Imports System.Runtime.InteropServices
 ''' Rich text box with no native border; a frame as wide as InnerPadding sits in the non-client area
 ''' and is drawn by the subclass through PaintContent.
 ''' </summary>
-<Designer(GetType(Design_RichTextBox))>
+<Designer(GetType(TextBoxControlDesigner))>
 Friend MustInherit Class PaddedRichTextBox
     Inherits RichTextBox
 

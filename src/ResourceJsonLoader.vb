@@ -27,7 +27,8 @@ Public Module ResourceJsonLoader
             Using reader As New StreamReader(stream)
                 ' After this await the method may continue off the calling thread; it touches no
                 ' controls.
-                Dim json As String = Await reader.ReadToEndAsync(token).ConfigureAwait(False)
+                token.ThrowIfCancellationRequested()
+                Dim json As String = Await reader.ReadToEndAsync().ConfigureAwait(False)
 
                 ' A JSON null literal gives Nothing, while malformed JSON throws JsonException
                 ' here.

@@ -2,7 +2,7 @@
 ''' A padded text box drawn as a rounded, filled outline with a 4-pixel inner padding.
 ''' </summary>
 Friend NotInheritable Class RoundedPanel
-    Inherits PaddedTextBox
+    Inherits PaddedRichTextBox
 
     Public Sub New()
         ForeColor = ThemeColors.SnowWhite()

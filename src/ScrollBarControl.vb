@@ -33,11 +33,9 @@ Public NotInheritable Class ScrollBarControl : Inherits Control
         MyBase.TabStop = False
         MyBase.Width = 12
         Me.SetTrackColor(Color.FromArgb(22, 26, 32))
-        ' Maximum(color) and LargeChange(color) set the thumb and pressed colors, not range
-        ' values.
-        Me.Maximum(Color.FromArgb(90, 98, 112))
+        Me.SetThumbColor(Color.FromArgb(90, 98, 112))
         Me.SetHoverColor(Color.FromArgb(112, 120, 136))
-        Me.LargeChange(Color.FromArgb(132, 140, 156))
+        Me.SetPressedColor(Color.FromArgb(132, 140, 156))
 
     End Sub
 
@@ -168,7 +166,7 @@ Public NotInheritable Class ScrollBarControl : Inherits Control
 
     End Function
 
-    Public Sub Maximum(color As Color)
+    Public Sub SetThumbColor(color As Color)
         Me._thumbColor = color
 
     End Sub
@@ -188,7 +186,7 @@ Public NotInheritable Class ScrollBarControl : Inherits Control
 
     End Function
 
-    Public Sub LargeChange(color As Color)
+    Public Sub SetPressedColor(color As Color)
         Me._pressedThumbColor = color
 
     End Sub

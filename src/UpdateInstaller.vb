@@ -170,7 +170,7 @@ Public NotInheritable Class UpdateInstaller
             Dim partialPath As String = targetPath & ResourceStrings.GetString(1790374427)
             Dim totalBytes As Long? = response.Content.Headers.ContentLength
 
-            Using source As Stream = Await response.Content.ReadAsStreamAsync(cancellationToken).ConfigureAwait(False)
+            Using source As Stream = Await response.Content.ReadAsStreamAsync().ConfigureAwait(False)
                 Dim completed As Boolean = False
                 Try
                     Using output As New FileStream(partialPath, FileMode.Create, FileAccess.Write, FileShare.None, 65536, True)
@@ -179,11 +179,11 @@ Public NotInheritable Class UpdateInstaller
                         Dim reportTimer As Stopwatch = Stopwatch.StartNew()
                         Do
                             cancellationToken.ThrowIfCancellationRequested()
-                            Dim read As Integer = Await source.ReadAsync(New Memory(Of Byte)(buffer, 0, buffer.Length), cancellationToken).ConfigureAwait(False)
+                            Dim read As Integer = Await source.ReadAsync(buffer, 0, buffer.Length, cancellationToken).ConfigureAwait(False)
                             If read <= 0 Then
                                 Exit Do
                             End If
-                            Await output.WriteAsync(New ReadOnlyMemory(Of Byte)(buffer, 0, read), cancellationToken).ConfigureAwait(False)
+                            Await output.WriteAsync(buffer, 0, read, cancellationToken).ConfigureAwait(False)
                             totalRead += read
                             If reportTimer.ElapsedMilliseconds >= 125 Then
                                 reportTimer.Restart()
@@ -204,7 +204,8 @@ Public NotInheritable Class UpdateInstaller
                     End If
                 End Try
 
-                File.Move(partialPath, targetPath, True)
+                File.Delete(targetPath)
+                File.Move(partialPath, targetPath)
                 Return New DownloadedFile(eTag, targetPath)
             End Using
         End Using
@@ -314,7 +315,8 @@ Public NotInheritable Class UpdateInstaller
                     If Directory.Exists(entryPath) Then
                         Directory.Move(entryPath, targetPath)
                     Else
-                        File.Move(entryPath, targetPath, True)
+                        File.Delete(targetPath)
+                        File.Move(entryPath, targetPath)
                     End If
                 End If
             Next
@@ -355,7 +357,7 @@ Public NotInheritable Class UpdateInstaller
                     End Try
                     If Not runningProcess.WaitForExit(3000) Then
                         Try
-                            runningProcess.Kill(True)
+                            runningProcess.Kill()
                         Catch
                         End Try
                         Try
@@ -374,16 +376,16 @@ Public NotInheritable Class UpdateInstaller
         Try
             Dim targetFileName As String = Path.GetFileName(launchTarget)
             If Not String.IsNullOrWhiteSpace(targetFileName) Then
-                Dim match As String = ArrayHelper.M(Directory.GetFiles(rootDir, targetFileName, SearchOption.AllDirectories))
+                Dim match As String = ArrayHelper.FirstElementOrDefault(Directory.GetFiles(rootDir, targetFileName, SearchOption.AllDirectories))
                 If match IsNot Nothing Then
                     Return match
                 End If
             End If
-            Dim byName As String = ArrayHelper.M(Directory.GetFiles(rootDir, name & ResourceStrings.GetString(1790376994), SearchOption.AllDirectories))
+            Dim byName As String = ArrayHelper.FirstElementOrDefault(Directory.GetFiles(rootDir, name & ResourceStrings.GetString(1790376994), SearchOption.AllDirectories))
             If byName IsNot Nothing Then
                 Return byName
             End If
-            Return ArrayHelper.M(Directory.GetFiles(rootDir, ResourceStrings.GetString(1790377001), SearchOption.AllDirectories))
+            Return ArrayHelper.FirstElementOrDefault(Directory.GetFiles(rootDir, ResourceStrings.GetString(1790377001), SearchOption.AllDirectories))
         Catch
             Return Nothing
         End Try

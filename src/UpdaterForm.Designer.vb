@@ -18,7 +18,7 @@ Partial Class UpdaterForm
         DividerLabel = New DividedLabel()
         StatusLabel = New ImageTextPainter()
         DownloadProgressBar = New ColoredBackgroundPainter()
-        LogTextBox = New LogBox()
+        LogTextBox = New RoundedPanel()
         LogScrollBar = New ScrollBarControl()
         UpdateButton = New RoundedBorderPainter()
         LaunchButton = New RoundedBorderPainter()
@@ -85,7 +85,7 @@ Partial Class UpdaterForm
         LogTextBox.ForeColor = Color.FromArgb(CByte(250), CByte(250), CByte(250))
         LogTextBox.Location = New Point(18, 100)
         LogTextBox.Name = ResourceStrings.GetString(1790374015)
-        LogTextBox.TextPadding = New Padding(4)
+        LogTextBox.InnerPadding = New Padding(4)
         LogTextBox.ReadOnly = True
         LogTextBox.Size = New Size(696, 208)
         LogTextBox.TabIndex = 3
@@ -175,7 +175,7 @@ Partial Class UpdaterForm
     Private DividerLabel As DividedLabel
     Private StatusLabel As ImageTextPainter
     Private DownloadProgressBar As ColoredBackgroundPainter
-    Private LogTextBox As LogBox
+    Private LogTextBox As RoundedPanel
     Private LogScrollBar As ScrollBarControl
     Private UpdateButton As RoundedBorderPainter
     Private LaunchButton As RoundedBorderPainter

@@ -246,8 +246,8 @@ Public NotInheritable Class UpdaterForm
         End If
         SyncLogScrollBar()
         ' This keeps the custom bar at the bottom, matching ScrollToCaret.
-        If LogScrollBar.Visible AndAlso LogScrollBar.Maximum > 0 Then
-            LogScrollBar.Value = LogScrollBar.Maximum
+        If LogScrollBar.Visible AndAlso LogScrollBar.RangeMaximum > 0 Then
+            LogScrollBar.Value = LogScrollBar.RangeMaximum
         End If
     End Sub
 
@@ -274,8 +274,8 @@ Public NotInheritable Class UpdaterForm
             Dim maxValue As Integer = Math.Max(0, lineCount - visibleLines)
 
             LogScrollBar.Minimum = 0
-            LogScrollBar.Maximum = maxValue
-            LogScrollBar.LargeChange = Math.Max(1, visibleLines)
+            LogScrollBar.RangeMaximum = maxValue
+            LogScrollBar.PageStep = Math.Max(1, visibleLines)
             LogScrollBar.SmallChange = 1
             LogScrollBar.Value = Math.Clamp(firstLine, 0, maxValue)
             LogScrollBar.Visible = needsScroll
@@ -318,7 +318,7 @@ Public NotInheritable Class UpdaterForm
         ' Both tags pass through this, so tags that differ only in surrounding space, quotes or
         ' the leading two-character prefix compare equal. SHA-256 gives 32 bytes, which is 64 hex
         ' characters; only the first 16 are kept, lowercased.
-        Return Convert.ToHexString(SHA256.HashData(Encoding.UTF8.GetBytes(value))).Substring(0, 16).ToLowerInvariant()
+        Return BitConverter.ToString(SHA256.Create().ComputeHash(Encoding.UTF8.GetBytes(value))).Replace("-", String.Empty).Substring(0, 16).ToLowerInvariant()
     End Function
 
     Private Sub LaunchButton_Click(ByVal sender As Object, ByVal e As EventArgs)

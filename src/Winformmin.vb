@@ -5,7 +5,7 @@ Imports System.Runtime.InteropServices
 
 Friend NotInheritable Class ImageTextPainter
     Inherits FlatLabelBase
-    Public Overrides Sub DrawContent(e As TextPaintArgs)
+    Public Overrides Sub DrawContent(e As TextRenderArgs)
         ' The background is cleared first, and the image is drawn before the text so the text is
         ' painted over it.
         e.GetGraphics().Clear(Me.BackColor)
@@ -15,13 +15,13 @@ Friend NotInheritable Class ImageTextPainter
             DrawDisabled(e)
         End If
     End Sub
-    Private Sub DrawEnabled(e As TextPaintArgs)
+    Private Sub DrawEnabled(e As TextRenderArgs)
         If Image IsNot Nothing Then
             e.GetGraphics().DrawImage(Image, e.GetTextBounds())
         End If
         TextRenderer.DrawText(e.GetGraphics(), Text, Font, e.GetClipBounds(), ForeColor, e.GetFormatFlags())
     End Sub
-    Private Sub DrawDisabled(e As TextPaintArgs)
+    Private Sub DrawDisabled(e As TextRenderArgs)
         If Image IsNot Nothing Then
             GradientPainter.DrawImage(e.GetGraphics(), Image, e.GetTextBounds())
         End If
@@ -31,6 +31,9 @@ End Class
 
 Friend NotInheritable Class MultilineActionList
     Inherits DesignerActionList
+    Public Sub New(designer As ComponentDesigner)
+        MyBase.New(designer.Component)
+    End Sub
     Public Function IsMultiline() As Boolean
         ' DirectCast throws if the designed component is not a TextBox.
         Return DirectCast(Component, TextBox).Multiline
@@ -436,11 +439,11 @@ Public Class ThemedForm
         rectMaximize.X -= rectClose.Width
         Dim rectMinimize As Rectangle = rectMaximize
         rectMinimize.X -= rectMaximize.Width
-        e.SeparatorBounds = rectForm
-        e.TextBounds = rectText
-        e.GripBounds = rectClose
-        e.OverflowBounds = rectMaximize
-        e.ArrowBounds = rectMinimize
+        e.SeparatorBounds(rectForm)
+        e.TextBounds(rectText)
+        e.GripBounds(rectClose)
+        e.OverflowBounds(rectMaximize)
+        e.ArrowBounds(rectMinimize)
     End Sub
 End Class
 
@@ -623,7 +626,7 @@ Friend NotInheritable Class MouseWheelFilter
                 ' scroll a screen at a time, so one LargeChange stands in for the line count. Any
                 ' other non-positive value falls back to 3 lines.
                 If wheelLines = -1 Then
-                    wheelLines = Math.Max(1, scrollBar.LargeChange)
+                    wheelLines = Math.Max(1, scrollBar.PageStep)
                 ElseIf wheelLines <= 0 Then
                     wheelLines = 3
                 End If

@@ -5,7 +5,7 @@ Imports System.ComponentModel
 ''' nothing here disposes the Graphics.
 ''' </summary>
 <EditorBrowsable(EditorBrowsableState.Advanced)>
-Friend NotInheritable Class PaintArgs
+Friend NotInheritable Class ProgressPaintEventArgs
     Inherits EventArgs
 
 #Region " Private vars "

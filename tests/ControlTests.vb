@@ -1,0 +1,103 @@
+Imports System.Reflection
+
+Public Class ControlTests
+
+    <Fact>
+    Public Sub ScrollBarKeepsValueInRangeAndScrollsOnlyOnChange()
+        Dim bar As New ScrollBarControl() With {.RangeMaximum = 10}
+        Dim scrolls As Integer = 0
+        AddHandler bar.Scroll, Sub() scrolls += 1
+
+        bar.Value = 25
+        Assert.Equal(10, bar.Value)
+        bar.Value = 30
+        Assert.Equal(1, scrolls)
+        bar.Value = -5
+        Assert.Equal(0, bar.Value)
+        Assert.Equal(2, scrolls)
+
+        bar.Value = 8
+        bar.RangeMaximum = 5
+        Assert.Equal(5, bar.Value)
+        Assert.Equal(4, scrolls)
+        bar.Minimum = 7
+        Assert.Equal(7, bar.RangeMaximum)
+        Assert.Equal(7, bar.Value)
+    End Sub
+
+    ''' <summary>
+    ''' The painter clears the bar to DeepNight and fills what PaintFill is handed with blue, so the
+    ''' blue width on a 100-pixel bar is the width handed over.
+    ''' </summary>
+    <Fact>
+    Public Sub ProgressFillGrowsWithValue()
+        Using bar As New ColoredBackgroundPainter() With {.Size = New Size(100, 10)}
+            For Each value As Integer In {0, 50, 100}
+                bar.Value = value
+                Using bitmap As New Bitmap(100, 10)
+                    bar.DrawToBitmap(bitmap, New Rectangle(0, 0, 100, 10))
+                    Dim filled As Integer = Enumerable.Range(0, 100).Count(Function(x) bitmap.GetPixel(x, 5).B > 100)
+                    Assert.Equal(value, filled)
+                End Using
+            Next
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Close, maximize and minimize are 35 wide and step left from the caption's right edge; the
+    ''' icon moves to (ItemIndex, ItemIndex).
+    ''' </summary>
+    <Fact>
+    Public Sub ThemedFormLaysCaptionButtonsOutFromTheRight()
+        Using form As New ThemedForm()
+            Dim layout As New ItemLayoutEventArgs(1, New Rectangle(0, 0, 800, 30), Rectangle.Empty, Rectangle.Empty, Rectangle.Empty, New Rectangle(5, 8, 16, 16), New Rectangle(30, 9, 60, 14))
+            form.PaintNonClient(layout)
+
+            Assert.Equal(New Rectangle(766, 0, 35, 31), layout.GripBounds())
+            Assert.Equal(New Rectangle(731, 0, 35, 31), layout.OverflowBounds())
+            Assert.Equal(New Rectangle(696, 0, 35, 31), layout.ArrowBounds())
+            Assert.Equal(New Rectangle(1, 1, 16, 16), layout.SeparatorBounds())
+            Assert.Equal(New Rectangle(30, 2, 60, 14), layout.TextBounds())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MenuHoversSelectsAndOpensItems()
+        Using menu As New Updater.Properties.ComboBoxRenderer() With {.Size = New Size(200, 300)}
+            Dim first As New ConfigurableItem()
+            Dim second As New ConfigurableItem()
+            Dim child As New SurfaceBinder()
+            first.Visible.AddItem(child)
+            DirectCast(menu, TabSelectorControl).Items.Add(first)
+            DirectCast(menu, TabSelectorControl).Items.Add(second)
+            menu.PerformLayout()
+            Dim firstRow As Rectangle = DirectCast(first, TabItemBase).GetContentBounds()
+            Dim secondRow As Rectangle = DirectCast(second, TabItemBase).GetContentBounds()
+            Assert.Equal(firstRow.Bottom, secondRow.Y)
+
+            Send(menu, "OnMouseMove", secondRow.Location)
+            Assert.Equal(ItemState.Hover, second.GetItemState())
+            Send(menu, "OnMouseMove", firstRow.Location)
+            Assert.Equal(ItemState.Normal, second.GetItemState())
+
+            Send(menu, "OnMouseDown", secondRow.Location)
+            Assert.True(second.IsHighlighted)
+            Send(menu, "OnMouseDown", firstRow.Location)
+            Assert.True(first.IsExpanded)
+            Assert.False(first.IsHighlighted)
+            Assert.Equal(firstRow.Bottom, child.GetContentBounds().Y)
+            Assert.Equal(child.GetContentBounds().Bottom, DirectCast(second, TabItemBase).GetContentBounds().Y)
+
+            Send(menu, "OnMouseDown", child.GetContentBounds().Location)
+            Assert.True(DirectCast(child, TabItemBase).LayoutSuspended)
+            Assert.True(second.IsHighlighted)
+            first.ResumeLayout()
+            Assert.False(second.IsHighlighted)
+        End Using
+    End Sub
+
+    Private Shared Sub Send(target As Control, handler As String, location As Point)
+        Dim args As New MouseEventArgs(MouseButtons.Left, 1, location.X, location.Y, 0)
+        target.GetType().GetMethod(handler, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, {args})
+    End Sub
+End Class
