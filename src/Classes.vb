@@ -352,7 +352,7 @@ Public Structure LookupKey
     Public Function Version() As Integer?
         Return _version
     End Function
-    Public Sub SetOffset(ByVal value As Integer?)
+    Public Sub SetVersion(ByVal value As Integer?)
         _version = value
     End Sub
     Public Function Offset() As Long?
