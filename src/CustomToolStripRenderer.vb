@@ -1,8 +1,8 @@
 Imports System.Runtime.CompilerServices
 
 ''' <summary>
-''' Does no painting of its own. Each step below runs only the handlers the host added, and does
-''' nothing when none are registered.
+''' Does no painting of its own for background, border, item text or menu-item background. Each step
+''' runs only the handlers the host added, and does nothing when none are registered.
 ''' </summary>
 Friend NotInheritable Class CustomToolStripRenderer
     Inherits ToolStripRenderer
@@ -128,30 +128,40 @@ Friend NotInheritable Class CustomToolStripRenderer
         Dim handler = gripRender
         If handler IsNot Nothing Then
             handler.Invoke(Me, e)
+        Else
+            MyBase.OnRenderGrip(e)
         End If
     End Sub
     Protected Overrides Sub OnRenderItemCheck(ByVal e As ToolStripItemImageRenderEventArgs)
         Dim handler = itemCheckRender
         If handler IsNot Nothing Then
             handler.Invoke(Me, e)
+        Else
+            MyBase.OnRenderItemCheck(e)
         End If
     End Sub
     Protected Overrides Sub OnRenderItemImage(ByVal e As ToolStripItemImageRenderEventArgs)
         Dim handler = itemImageRender
         If handler IsNot Nothing Then
             handler.Invoke(Me, e)
+        Else
+            MyBase.OnRenderItemImage(e)
         End If
     End Sub
     Protected Overrides Sub OnRenderArrow(ByVal e As ToolStripArrowRenderEventArgs)
         Dim handler = arrowRender
         If handler IsNot Nothing Then
             handler.Invoke(Me, e)
+        Else
+            MyBase.OnRenderArrow(e)
         End If
     End Sub
     Protected Overrides Sub OnRenderSeparator(ByVal e As ToolStripSeparatorRenderEventArgs)
         Dim handler = separatorRender
         If handler IsNot Nothing Then
             handler.Invoke(Me, e)
+        Else
+            MyBase.OnRenderSeparator(e)
         End If
     End Sub
 End Class

@@ -49,7 +49,8 @@ Friend MustInherit Class MenuPainter
             textX += 16 + 6
         End If
         item.SetContentBounds(New Rectangle(0, y, Width, height))
-        item.SetStripBounds(New Rectangle(textX, y, Math.Max(0, Width - textX - height), height))
+        ' The text ends 5 pixels before the arrow box less 1 pixel a side, where the arrow is drawn.
+        item.SetStripBounds(New Rectangle(textX, y, Math.Max(0, Width - textX - height - 4), height))
         Return y + height
     End Function
 
@@ -69,7 +70,9 @@ Friend MustInherit Class MenuPainter
 
     Protected Overrides Sub OnMouseMove(ByVal e As MouseEventArgs)
         MyBase.OnMouseMove(e)
-        SetHoveredItem(ItemAt(e.Location))
+        Dim item As TabItemBase = ItemAt(e.Location)
+        ' Hidden items act like empty space and never show hover.
+        SetHoveredItem(If(item IsNot Nothing AndAlso item.Visible, item, Nothing))
     End Sub
 
     Protected Overrides Sub OnMouseLeave(ByVal e As EventArgs)

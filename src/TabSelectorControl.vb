@@ -3,7 +3,7 @@ Imports System.ComponentModel
 
 ''' <summary>
 ''' Base for controls that show ConfigurableItem items. Adding an item attaches it to this control.
-''' The hovered item is marked pressed, and selecting an item clears the selection of its siblings.
+''' The hovered item is marked pressed, and selecting a row clears the selection of every other row.
 ''' </summary>
 Friend MustInherit Class TabSelectorControl
     Inherits Control
@@ -42,17 +42,18 @@ Friend MustInherit Class TabSelectorControl
     End Sub
 
     ''' <summary>
-    ''' The siblings of a top-level item are the other items; those of a sub item are the other sub
-    ''' items of its parent.
+    ''' One row per control is selected: the top-level items and the sub items of every item.
     ''' </summary>
     Friend Sub SetSelectedItem(ByVal item As TabItemBase, ByVal value As Boolean)
         If value Then
-            Dim binder As SurfaceBinder = TryCast(item, SurfaceBinder)
-            Dim siblings As IEnumerable = If(binder Is Nothing, DirectCast(Items, IEnumerable), binder.GetHost2().Visible)
-            For Each other As TabItemBase In siblings
-                If other IsNot item Then
-                    other.LayoutSuspended = False
-                End If
+            For Each box As ConfigurableItem In Items
+                Dim rows As New List(Of TabItemBase) From {box}
+                rows.AddRange(box.Visible.Cast(Of TabItemBase)())
+                For Each other As TabItemBase In rows
+                    If other IsNot item Then
+                        other.LayoutSuspended = False
+                    End If
+                Next
             Next
         End If
         Invalidate()

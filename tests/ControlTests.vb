@@ -79,6 +79,11 @@ Public Class ControlTests
             Assert.Equal(ItemState.Hover, second.GetItemState())
             Send(menu, "OnMouseMove", firstRow.Location)
             Assert.Equal(ItemState.Normal, second.GetItemState())
+            DirectCast(second, TabItemBase).Visible = False
+            Send(menu, "OnMouseMove", secondRow.Location)
+            Assert.Equal(ItemState.Normal, second.GetItemState())
+            DirectCast(second, TabItemBase).Visible = True
+            Assert.Equal(second.GetClipBounds().X + 1, DirectCast(second, TabItemBase).GetStripBounds().Right + 5)
 
             Send(menu, "OnMouseDown", secondRow.Location)
             Assert.True(second.IsHighlighted)
@@ -90,9 +95,9 @@ Public Class ControlTests
 
             Send(menu, "OnMouseDown", child.GetContentBounds().Location)
             Assert.True(DirectCast(child, TabItemBase).LayoutSuspended)
-            Assert.True(second.IsHighlighted)
-            first.ResumeLayout()
             Assert.False(second.IsHighlighted)
+            first.ResumeLayout()
+            Assert.False(DirectCast(child, TabItemBase).LayoutSuspended)
         End Using
     End Sub
 
