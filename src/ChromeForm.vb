@@ -51,6 +51,7 @@ Public MustInherit Class ChromeForm
 
     Public Sub SetIcon(ByVal value As Icon)
         Icon = value
+        _smallIcon?.Dispose()
         _smallIcon = New Icon(Icon, SystemInformation.SmallIconSize)
     End Sub
 
@@ -226,7 +227,8 @@ Public MustInherit Class ChromeForm
     End Sub
 
     Private Function GetMouseCoords(ByVal lParam As IntPtr) As Point
-        Dim convertedValue As Integer = lParam.ToInt32()
+        ' Only the low 32 bits count; a 64-bit process may hand them zero-extended.
+        Dim convertedValue As Integer = CInt(lParam.ToInt64() << 32 >> 32)
 
         ' Sign-extends the low word for x and shifts the high word for y: &H00C8FFF6 gives (-10,
         ' 200). Subtracting Left and Top makes the point window-relative, matching the caption
@@ -411,11 +413,13 @@ Public MustInherit Class ChromeForm
 
     ''' <summary>
     ''' Recomputed on every move so maximizing uses the working area of the screen the form is on. A
-    ''' 1920×1040 area gives bounds (1,1,1919,1039).
+    ''' 1920×1040 area at the screen's top-left gives bounds (1,1,1919,1039); an area that starts
+    ''' lower or further right, past a taskbar, moves the bounds with it.
     ''' </summary>
     Private Sub UpdateMaximizedBounds()
         Dim bounds As Rectangle = New Rectangle(1, 1, 0, 0)
         Dim workingArea As Rectangle = Screen.GetWorkingArea(Me)
+        bounds.Offset(workingArea.X - Screen.GetBounds(Me).X, workingArea.Y - Screen.GetBounds(Me).Y)
         bounds.Size = workingArea.Size
         bounds.Width -= 1
         bounds.Height -= 1

@@ -222,7 +222,7 @@ Friend MustInherit Class FlatGroupBoxBase
     End Sub
     Private Function GetTextFormatFlags() As TextFormatFlags
         Dim flags As TextFormatFlags = TextFormatFlags.WordBreak Or TextFormatFlags.TextBoxControl Or TextFormatFlags.PreserveGraphicsClipping Or TextFormatFlags.PreserveGraphicsTranslateTransform
-        If ShowKeyboardCues Then
+        If Not ShowKeyboardCues Then
             flags = flags Or TextFormatFlags.HidePrefix
         End If
         ' Right-to-left text is also right-aligned. MeasureTextBounds reads the Right flag to

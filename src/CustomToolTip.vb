@@ -70,6 +70,7 @@ Friend MustInherit Class CustomToolTip
 
         Dim ttea = New TextRenderEventArgs(e.Graphics, e.Bounds, iconBounds, textBounds, titleBounds, ttFlags, innerFlags, e.Font, titleFont, e.ToolTipText)
         DrawLayout(ttea)
+        titleFont.Dispose()
     End Sub
 
     Private Function GetIconBounds() As Rectangle

@@ -226,7 +226,7 @@ Friend MustInherit Class CustomMenuStripBase
 			Dim textXoffset As Integer = 0
 
 			' Icon
-			If MyBase.Images IsNot Nothing Then
+			If DirectCast(box, TabItemBase).Image IsNot Nothing Then
 				' Vertically centred in the padded area: top + half its height - half the image
 				' height.
 				iconBound = New Rectangle(paddingBounds.X, paddingBounds.Y + paddingBounds.Height \ 2 - imgSize.Height \ 2, imgSize.Width, imgSize.Height)

@@ -103,7 +103,7 @@ Partial Friend NotInheritable Class OwnedList
     End Function
 
     Public Sub InsertItem(ByVal index As Integer, ByVal item As SurfaceBinder)
-        If index < 0 OrElse index >= items.Count Then
+        If index < 0 OrElse index > items.Count Then
             Throw New ArgumentOutOfRangeException(ResourceStrings.GetString(1790375822))
         End If
         items.Insert(index, item)
@@ -122,7 +122,8 @@ Partial Friend NotInheritable Class OwnedList
     ''' </summary>
     Private Function AddObject(ByVal item As Object) As Integer
         If TypeOf item Is SurfaceBinder Then
-            Return IndexOfItem(AddItem(DirectCast(item, SurfaceBinder)))
+            AddItem(DirectCast(item, SurfaceBinder))
+            Return items.Count - 1
         Else
             Return -1
         End If
@@ -180,7 +181,7 @@ Partial Friend NotInheritable Class OwnedList
         If index < 0 OrElse index >= items.Count Then
             Throw New ArgumentOutOfRangeException(ResourceStrings.GetString(1790375861))
         End If
-        RemoveItem(items(index))
+        items.RemoveAt(index)
     End Sub
 
     Private Sub IListRemoveAt(ByVal index As Integer) Implements IList.RemoveAt

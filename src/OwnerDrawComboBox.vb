@@ -210,8 +210,9 @@ Friend MustInherit Class OwnerDrawComboBox
     End Sub
 
     Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
-        ' Set before the base call, so the pressed look is already queued when the list opens.
-        Me._dropped = True
+        ' Set before the base call, so the pressed look is already queued when the list opens. Only
+        ' the left button opens it.
+        If e.Button = MouseButtons.Left Then Me._dropped = True
         Me.Invalidate()
         MyBase.OnMouseDown(e)
     End Sub

@@ -103,7 +103,8 @@ Friend MustInherit Class PaddedRichTextBox
 
     Protected Overrides Sub WndProc(ByRef m As Message)
         If m.Msg = 132 Then ' WM_NCHITTEST
-            Dim lparam As Integer = m.LParam.ToInt32()
+            ' Only the low 32 bits count; a 64-bit process may hand them zero-extended.
+            Dim lparam As Integer = CInt(m.LParam.ToInt64() << 32 >> 32)
 
             ' The low word is x and the high word is y, both signed. Shifting left then right by
             ' 16 sign-extends x, so points left of or above the primary monitor stay negative (low

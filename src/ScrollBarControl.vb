@@ -320,6 +320,7 @@ Public NotInheritable Class ScrollBarControl : Inherits Control
 
         If Me.isPressed Then
             Me.isPressed = False
+            Me.Convex = MyBase.ClientRectangle.Contains(e.Location)
             MyBase.Capture = False
             MyBase.Invalidate()
 
@@ -369,7 +370,7 @@ Public NotInheritable Class ScrollBarControl : Inherits Control
         ' Thumb is proportional to page/(range+page). Example: 196*10/100 gives 20, which the next
         ' line raises to 28.
         Dim thumbH As Integer = CInt(view * (CDbl(Me.PageStep) / CDbl(range + Me.PageStep)))
-        thumbH = Math.Clamp(thumbH, 28, view)
+        thumbH = Math.Clamp(thumbH, Math.Min(28, view), view)
         Dim usable As Integer = view - thumbH
         Dim fraction As Double = If(range = 0, 0.0, (Me._value - Me._minimum) / CDbl(range))
 

@@ -41,7 +41,8 @@ Friend NotInheritable Class TextBoxControlDesigner
             ' InvalidCastException here.
             Dim lines As ArrayList = CType(MyBase.SnapLines, ArrayList)
             Dim offset As Integer
-            offset = Control.ClientRectangle.Y
+            ' The baseline sits one font ascent below the top of the client area.
+            offset = Control.ClientRectangle.Y + CInt(Control.Font.GetHeight() * Control.Font.FontFamily.GetCellAscent(Control.Font.Style) / Control.Font.FontFamily.GetLineSpacing(Control.Font.Style))
 
             lines.Add(New System.Windows.Forms.Design.Behavior.SnapLine(System.Windows.Forms.Design.Behavior.SnapLineType.Baseline, offset, System.Windows.Forms.Design.Behavior.SnapLinePriority.Medium))
             Return lines

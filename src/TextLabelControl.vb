@@ -27,7 +27,7 @@ Friend MustInherit Class TextLabelControl
     Private Function GetTextFormattingFlags() As TextFormatFlags
         Dim flags As TextFormatFlags = TextFormatFlags.SingleLine Or TextFormatFlags.VerticalCenter
 
-        If ShowKeyboardCues Then
+        If Not ShowKeyboardCues Then
             flags = flags Or TextFormatFlags.HidePrefix
         End If
 

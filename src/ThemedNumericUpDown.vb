@@ -93,7 +93,8 @@ Friend MustInherit Class ThemedNumericUpDown : Inherits NumericUpDown
 		' WM_NCHITTEST. The point arrives in screen coordinates, and any hit inside the window
 		' answers HTCLIENT (1), so the padding frame behaves as client area for the mouse.
 		If (m.Msg = 132) Then
-			Dim value1 As Integer = m.LParam.ToInt32()
+			' Only the low 32 bits count; a 64-bit process may hand them zero-extended.
+			Dim value1 As Integer = CInt(m.LParam.ToInt64() << 32 >> 32)
 			' The shifts sign-extend each 16-bit half, so negative screen coordinates on
 			' multi-monitor setups survive. For example, 0x0005FFFE gives x = -2, y = 5.
 			Dim point1 As New Point(value1 << 16 >> 16, value1 >> 16)

@@ -71,7 +71,7 @@ Friend MustInherit Class TickedTrackBar
 
         If Orientation = Orientation.Horizontal Then
             If Not RightToLeft = RightToLeft.Yes Then
-                value.Width = thumbRectangle.X
+                value.Width = thumbRectangle.X - channelRectangle.X
             Else
                 value.X = thumbRectangle.Right
                 value.Width = channelRectangle.Right - thumbRectangle.Right

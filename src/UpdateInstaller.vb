@@ -47,6 +47,7 @@ Public NotInheritable Class UpdateInstaller
         Directory.CreateDirectory(installDir)
 
         Await ExtractArchiveAsync(downloaded.GetPath(), installDir, progress, cancellationToken).ConfigureAwait(False)
+        File.Delete(downloaded.GetPath())
         FlattenSingleSubdirectory(installDir)
 
         Dim artifact As New ArtifactInfo() With {
@@ -367,6 +368,8 @@ Public NotInheritable Class UpdateInstaller
                     End If
                     progress?.Report(New LookupKey(UpdatePhase.Applying, ResourceStrings.GetString(1790377011) & runningProcess.ProcessName, Nothing, Nothing, Nothing))
                 Catch
+                Finally
+                    runningProcess.Dispose()
                 End Try
             Next
         Next

@@ -523,6 +523,7 @@ Friend NotInheritable Class IconPainter
         ' on the Graphics, so the glyph lands inside a translated bounds.
         Dim flags As TextFormatFlags = TextFormatFlags.HorizontalCenter Or TextFormatFlags.VerticalCenter Or TextFormatFlags.PreserveGraphicsTranslateTransform Or TextFormatFlags.NoPadding
         TextRenderer.DrawText(g, CStr(text), scaledFont, bounds, glyphColor, flags)
+        scaledFont.Dispose()
     End Sub
 End Class
 

@@ -23,6 +23,13 @@ Public Class ControlTests
         bar.Minimum = 7
         Assert.Equal(7, bar.RangeMaximum)
         Assert.Equal(7, bar.Value)
+
+        ' Shorter than the 28-pixel thumb: the thumb fills the track.
+        bar.RangeMaximum = 20
+        bar.Size = New Size(12, 20)
+        Using bitmap As New Bitmap(12, 20)
+            bar.DrawToBitmap(bitmap, New Rectangle(0, 0, 12, 20))
+        End Using
     End Sub
 
     ''' <summary>
@@ -101,8 +108,59 @@ Public Class ControlTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub SubItemListInsertsUpToItsEnd()
+        Dim owner As New ConfigurableItem()
+        Dim last As New SurfaceBinder()
+        owner.Visible.InsertItem(0, New SurfaceBinder())
+        owner.Visible.InsertItem(1, last)
+        Assert.Equal(1, owner.Visible.IndexOfItem(last))
+        Assert.Throws(Of ArgumentOutOfRangeException)(Sub() owner.Visible.InsertItem(3, New SurfaceBinder()))
+    End Sub
+
+    ''' <summary>
+    ''' An item without an image starts its text at the left padding, even when the strip has an
+    ''' image list.
+    ''' </summary>
+    <Fact>
+    Public Sub MenuStripGivesTheIconAreaOnlyToItemsWithAnImage()
+        Using strip As New PlainMenuStrip() With {.Size = New Size(300, 30)}
+            Dim plain As New ConfigurableItem()
+            DirectCast(strip, TabSelectorControl).Images = New ImageList()
+            DirectCast(strip, TabSelectorControl).Items.Add(plain)
+            strip.PerformLayout()
+            Assert.Equal(DirectCast(plain, TabItemBase).GetContentBounds().X + 7, DirectCast(plain, TabItemBase).GetStripBounds().X)
+        End Using
+    End Sub
+
     Private Shared Sub Send(target As Control, handler As String, location As Point)
         Dim args As New MouseEventArgs(MouseButtons.Left, 1, location.X, location.Y, 0)
         target.GetType().GetMethod(handler, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, {args})
+    End Sub
+End Class
+
+''' <summary>
+''' Paints nothing, so only the base's layout and mouse handling run.
+''' </summary>
+Friend NotInheritable Class PlainMenuStrip
+    Inherits CustomMenuStripBase
+
+    Public Overrides Sub PaintBackground(e As ToolStripRenderEventArgs)
+    End Sub
+    Public Overrides Sub PaintBorder(e As ToolStripRenderEventArgs)
+    End Sub
+    Public Overrides Sub PaintGrip(e As ToolStripRenderEventArgs)
+    End Sub
+    Public Overrides Sub PaintItemImage(e As ToolStripItemImageRenderEventArgs)
+    End Sub
+    Public Overrides Sub PaintItemText(e As ToolStripItemTextRenderEventArgs)
+    End Sub
+    Public Overrides Sub PaintItem(e As ToolStripItemRenderEventArgs)
+    End Sub
+    Public Overrides Sub PaintContent(e As PaintEventArgs)
+    End Sub
+    Public Overrides Sub PaintOverlay(e As PaintEventArgs)
+    End Sub
+    Public Overrides Sub PaintMenuItem(e As ItemPaintArgs)
     End Sub
 End Class
