@@ -418,8 +418,9 @@ Public MustInherit Class ChromeForm
     ''' </summary>
     Private Sub UpdateMaximizedBounds()
         Dim bounds As Rectangle = New Rectangle(1, 1, 0, 0)
-        Dim workingArea As Rectangle = Screen.GetWorkingArea(Me)
-        bounds.Offset(workingArea.X - Screen.GetBounds(Me).X, workingArea.Y - Screen.GetBounds(Me).Y)
+        Dim current As Screen = Screen.FromControl(Me)
+        Dim workingArea As Rectangle = current.WorkingArea
+        bounds.Offset(workingArea.X - current.Bounds.X, workingArea.Y - current.Bounds.Y)
         bounds.Size = workingArea.Size
         bounds.Width -= 1
         bounds.Height -= 1
