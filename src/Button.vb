@@ -57,10 +57,10 @@ Friend MustInherit Class CustomFlatButtonBase : Inherits Button
     ''' below.
     ''' </summary>
     Protected NotOverridable Overrides Sub OnPaint(e As PaintEventArgs)
-        ' Called before d(), r() and M() are read into the paint args, so keep this order.
-        Me.painter.M(e)
+        ' Called before the bounds and flags are read into the paint args, so keep this order.
+        Me.painter.Layout(e)
         Dim state As ItemState = Me.GetState()
-        Dim params As ComboButtonPaintArgs = New ComboButtonPaintArgs(e.Graphics, state, Me.painter.d(), Me.painter.r(), Me.painter.M())
+        Dim params As ComboButtonPaintArgs = New ComboButtonPaintArgs(e.Graphics, state, Me.painter.GetImageBounds(), Me.painter.GetTextBounds(), Me.painter.GetTextFlags())
 
         Me.PaintButton(params)
 

@@ -1,6 +1,6 @@
 ''' <summary>
-''' Lays out an owner-drawn button, check box or radio button. M(e) works out the glyph, image and
-''' text bounds and the text flags; sx(), d(), r() and M() then return them.
+''' Lays out an owner-drawn button, check box or radio button. Layout(e) works out the glyph, image
+''' and text bounds and the text flags; the getters then return them.
 ''' </summary>
 Friend NotInheritable Class ButtonPainter
 
@@ -19,7 +19,7 @@ Friend NotInheritable Class ButtonPainter
     ''' padded area, or the right edge when right to left; the text takes what is left beside it, 4
     ''' pixels away. The image is placed in the text area by ImageAlign.
     ''' </summary>
-    Public Sub M(ByVal e As PaintEventArgs)
+    Public Sub Layout(ByVal e As PaintEventArgs)
         Dim pad As Padding = _owner.Padding
         Dim content As New Rectangle(pad.Left, pad.Top, _owner.Width - pad.Horizontal, _owner.Height - pad.Vertical)
         Dim isRightToLeft As Boolean = _owner.RightToLeft = RightToLeft.Yes
@@ -52,25 +52,25 @@ Friend NotInheritable Class ButtonPainter
     ''' <summary>
     ''' The check or radio glyph; empty for a plain button.
     ''' </summary>
-    Public Function sx() As Rectangle
+    Public Function GetGlyphBounds() As Rectangle
         Return _glyphBounds
     End Function
 
     ''' <summary>
     ''' The image; empty when the owner has no image.
     ''' </summary>
-    Public Function d() As Rectangle
+    Public Function GetImageBounds() As Rectangle
         Return _imageBounds
     End Function
 
     ''' <summary>
     ''' The text.
     ''' </summary>
-    Public Function r() As Rectangle
+    Public Function GetTextBounds() As Rectangle
         Return _textBounds
     End Function
 
-    Public Function M() As TextFormatFlags
+    Public Function GetTextFlags() As TextFormatFlags
         Return _flags
     End Function
 

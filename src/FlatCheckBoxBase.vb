@@ -76,14 +76,14 @@ Friend MustInherit Class FlatCheckBoxBase
 
     Protected NotOverridable Overrides Sub OnPaint(ByVal pe As PaintEventArgs)
 
-        painter.M(pe)
+        painter.Layout(pe)
 
         Dim state As ItemState = GetState()
 
         Dim button As New TextRenderArgs(
             pe.Graphics, state,
-            painter.sx(), painter.d(),
-            painter.r(), painter.M())
+            painter.GetGlyphBounds(), painter.GetImageBounds(),
+            painter.GetTextBounds(), painter.GetTextFlags())
 
         DrawContent(button)
 

@@ -22,9 +22,9 @@ Friend MustInherit Class FlatRadioButtonBase
     ''' Pressed wins over hover.
     ''' </summary>
     Protected NotOverridable Overrides Sub OnPaint(ByVal pe As PaintEventArgs)
-        painter.M(pe)
+        painter.Layout(pe)
         Dim state As ItemState = If(isPressed, ItemState.Pressed, If(isHovered, ItemState.Hover, ItemState.Normal))
-        PaintCore(New TextRenderArgs(pe.Graphics, state, painter.sx(), painter.d(), painter.r(), painter.M()))
+        PaintCore(New TextRenderArgs(pe.Graphics, state, painter.GetGlyphBounds(), painter.GetImageBounds(), painter.GetTextBounds(), painter.GetTextFlags()))
     End Sub
 
     Protected Overrides Sub OnMouseEnter(ByVal e As EventArgs)
