@@ -36,7 +36,7 @@ Friend NotInheritable Class FontLoader
             Marshal.Copy(data, 0, dataPtr, data.Length)
 
             Dim numFonts As Integer = 0
-            NativeMethods.M(dataPtr, data.Length, IntPtr.Zero, numFonts)
+            NativeMethods.AddFontMemResourceEx(dataPtr, data.Length, IntPtr.Zero, numFonts)
             FontLoader.GetFontCollection().AddMemoryFont(dataPtr, data.Length)
         End If
     End Sub

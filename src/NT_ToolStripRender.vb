@@ -392,14 +392,14 @@ Friend MustInherit Class CustomMenuStripBase
 		Dim m As DropDownMenu = CType(sender, DropDownMenu)
 
 		If m.Visible Then
-			NativeMethods.M(m.Handle, 75, 4)
+			NativeMethods.AnimateWindow(m.Handle, 75, 4)
 		End If
 	End Sub
 
 	Private Sub dDropDown_Closing(sender As Object, e As ToolStripDropDownClosingEventArgs)
 		Dim m As DropDownMenu = CType(sender, DropDownMenu)
 
-		NativeMethods.M(m.Handle, 75, 65544)
+		NativeMethods.AnimateWindow(m.Handle, 75, 65544)
 
 		DirectCast(CType(m.Tag, ConfigurableItem), TabItemBase).SetChecked(False)
 

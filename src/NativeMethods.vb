@@ -34,17 +34,17 @@ Friend NotInheritable Class NativeMethods
     End Function
 
     ''' <summary>
-    ''' AddFontMemResourceEx: makes the font in the memory block available to the process.
+    ''' Makes the font in the memory block available to the process.
     ''' </summary>
-    <DllImport("gdi32.dll", EntryPoint:="AddFontMemResourceEx")>
-    Public Shared Function M(pbFont As IntPtr, cbFont As Integer, pdv As IntPtr, ByRef pcFonts As Integer) As IntPtr
+    <DllImport("gdi32.dll")>
+    Public Shared Function AddFontMemResourceEx(pbFont As IntPtr, cbFont As Integer, pdv As IntPtr, ByRef pcFonts As Integer) As IntPtr
     End Function
 
     ''' <summary>
-    ''' AnimateWindow: shows or hides the window with the effect named by the flags.
+    ''' Shows or hides the window with the effect named by the flags.
     ''' </summary>
-    <DllImport("user32.dll", EntryPoint:="AnimateWindow")>
-    Public Shared Function M(hWnd As IntPtr, dwTime As Integer, dwFlags As Integer) As Boolean
+    <DllImport("user32.dll")>
+    Public Shared Function AnimateWindow(hWnd As IntPtr, dwTime As Integer, dwFlags As Integer) As Boolean
     End Function
 
     <DllImport("user32.dll")>
