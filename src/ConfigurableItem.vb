@@ -12,7 +12,7 @@ Friend NotInheritable Class ConfigurableItem
     Private _isChecked As Boolean
     Private _clientBounds As Rectangle
     Private _stripBounds As Rectangle
-    Private _style As DropDownMenu
+    Private _dropDownMenu As DropDownMenu
     Private Shadows ImageList As OwnedList
 
     ''' <summary>
@@ -126,12 +126,12 @@ Friend NotInheritable Class ConfigurableItem
         End Get
     End Property
 
-    Friend Function GetStyle() As DropDownMenu
-        Return _style
+    Friend Function GetDropDownMenu() As DropDownMenu
+        Return _dropDownMenu
     End Function
 
-    Friend Sub SetStyle(ByVal value As DropDownMenu)
-        _style = value
+    Friend Sub SetDropDownMenu(ByVal value As DropDownMenu)
+        _dropDownMenu = value
     End Sub
 
     ''' <summary>

@@ -334,7 +334,7 @@ Friend MustInherit Class CustomMenuStripBase
 		Dim m As DropDownMenu
 		' The menu is built once per item and cached, so handlers are attached only once and
 		' reopening adds no duplicates.
-		If box.GetStyle() Is Nothing Then
+		If box.GetDropDownMenu() Is Nothing Then
 			m = New DropDownMenu()
 			m.DropShadowEnabled = True
 			m.ShowCheckMargin = False
@@ -345,14 +345,14 @@ Friend MustInherit Class CustomMenuStripBase
 			AddHandler m.VisibleChanged, AddressOf dDropDown_VisibleChanged
 			AddHandler m.ItemClicked, AddressOf dDropDown_ItemClicked
 
-			m.M(New DropDownMenu.r(AddressOf PaintBackground))
-			m.M(New DropDownMenu.Z(AddressOf PaintBorder))
-			m.M(New DropDownMenu.ax(AddressOf PaintItem))
-			m.M(New DropDownMenu.aw(AddressOf PaintItem))
+			m.AddRenderHandler(New DropDownMenu.BackgroundHandler(AddressOf PaintBackground))
+			m.AddRenderHandler(New DropDownMenu.BorderHandler(AddressOf PaintBorder))
+			m.AddRenderHandler(New DropDownMenu.ItemHandler(AddressOf PaintItem))
+			m.AddRenderHandler(New DropDownMenu.SeparatorHandler(AddressOf PaintItem))
 
-			box.SetStyle(m)
+			box.SetDropDownMenu(m)
 		Else
-			m = box.GetStyle()
+			m = box.GetDropDownMenu()
 		End If
 
 		' Update items each time, because they may have changed
