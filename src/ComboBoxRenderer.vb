@@ -23,14 +23,14 @@ Friend NotInheritable Class ComboBoxRenderer
     ''' when Visible is False.
     ''' </summary>
     Public Overrides Sub PaintItem(ByVal e As ItemPaintArgs)
-        Dim highlighted As Boolean = e.GetStyle().IsHighlighted
-        Dim showArrow As Boolean = e.GetStyle().HasChildren AndAlso Me.Items
+        Dim highlighted As Boolean = e.GetItem().Selected
+        Dim showArrow As Boolean = e.GetItem().HasChildren AndAlso Me.ItemsEnabled
         Dim itemBounds As Rectangle
         Dim arrowBounds As Rectangle
         Dim direction As ArrowDirection
 
         ' An open sub menu is not drawn as highlighted.
-        If e.GetStyle().HasChildren AndAlso e.GetStyle().IsExpanded Then
+        If e.GetItem().HasChildren AndAlso e.GetItem().IsExpanded Then
             highlighted = False
         End If
 
@@ -43,31 +43,31 @@ Friend NotInheritable Class ComboBoxRenderer
         If highlighted Then
             e.GetGraphics().FillRectangle(BrushPalette.GetBrush08(), itemBounds)
             ControlPaint.DrawBorder(e.GetGraphics(), itemBounds, ThemeColors.IndigoMuted(), ButtonBorderStyle.Solid)
-        ElseIf e.GetOwner() = ItemState.Hover Then
+        ElseIf e.GetState() = ItemState.Hover Then
             e.GetGraphics().FillRectangle(BrushPalette.GetBrush11(), itemBounds)
             ControlPaint.DrawBorder(e.GetGraphics(), itemBounds, ThemeColors.SlateGray(), ButtonBorderStyle.Solid)
         End If
 
         ' Image.
-        If DirectCast(e.GetStyle(), TabItemBase).Image IsNot Nothing Then
-            If DirectCast(e.GetStyle(), TabItemBase).Visible Then
-                e.GetGraphics().DrawImage(DirectCast(e.GetStyle(), TabItemBase).Image, e.GetContentBounds())
+        If e.GetItem().Image IsNot Nothing Then
+            If e.GetItem().Visible Then
+                e.GetGraphics().DrawImage(e.GetItem().Image, e.GetImageBounds())
             Else
-                GradientPainter.DrawImage(e.GetGraphics(), DirectCast(e.GetStyle(), TabItemBase).Image, e.GetContentBounds())
+                GradientPainter.DrawImage(e.GetGraphics(), e.GetItem().Image, e.GetImageBounds())
             End If
         End If
 
-        arrowBounds = e.GetOuterBounds()
+        arrowBounds = e.GetArrowBounds()
         arrowBounds.Inflate(-1, -1)
         ' Only X moves, to 5 px past the text area. The width and height from the outer bounds,
         ' less 1 px per side, stay as they are.
-        arrowBounds.X = e.GetInnerBounds().Right + 5
+        arrowBounds.X = e.GetTextBounds().Right + 5
 
-        If DirectCast(e.GetStyle(), TabItemBase).Visible Then
+        If e.GetItem().Visible Then
             If showArrow Then
                 direction = ArrowDirection.Right
                 ' The arrow points down while the sub menu is open and right otherwise.
-                If e.GetStyle().IsExpanded Then
+                If e.GetItem().IsExpanded Then
                     direction = ArrowDirection.Down
                 End If
 
@@ -81,61 +81,61 @@ Friend NotInheritable Class ComboBoxRenderer
             ' Each branch returns after its text, so the grey drawing below runs only when Visible
             ' is False.
             If highlighted Then
-                TextRenderer.DrawText(e.GetGraphics(), DirectCast(e.GetStyle(), TabItemBase).Text, e.GetStyle().ResolveFont(), e.GetInnerBounds(), ThemeColors.PaleGray(), e.GetFormatFlags())
+                TextRenderer.DrawText(e.GetGraphics(), e.GetItem().Text, e.GetItem().ResolveFont(), e.GetTextBounds(), ThemeColors.PaleGray(), e.GetFormatFlags())
                 Return
             End If
 
-            TextRenderer.DrawText(e.GetGraphics(), DirectCast(e.GetStyle(), TabItemBase).Text, e.GetStyle().ResolveFont(), e.GetInnerBounds(), ThemeColors.LightGray(), e.GetFormatFlags())
+            TextRenderer.DrawText(e.GetGraphics(), e.GetItem().Text, e.GetItem().ResolveFont(), e.GetTextBounds(), ThemeColors.LightGray(), e.GetFormatFlags())
             Return
         End If
 
         ' Disabled item.
         If showArrow Then
-            If e.GetStyle().IsExpanded Then
+            If e.GetItem().IsExpanded Then
                 IconPainter.DrawArrow(e.GetGraphics(), arrowBounds, ArrowDirection.Down, ThemeColors.MediumGray())
             Else
                 IconPainter.DrawArrow(e.GetGraphics(), arrowBounds, ArrowDirection.Right, ThemeColors.MediumGray())
             End If
         End If
 
-        TextRenderer.DrawText(e.GetGraphics(), DirectCast(e.GetStyle(), TabItemBase).Text, e.GetStyle().ResolveFont(), e.GetInnerBounds(), ThemeColors.MediumGray(), e.GetFormatFlags())
+        TextRenderer.DrawText(e.GetGraphics(), e.GetItem().Text, e.GetItem().ResolveFont(), e.GetTextBounds(), ThemeColors.MediumGray(), e.GetFormatFlags())
     End Sub
 
     ''' <summary>
-    ''' Paints one sub item. LayoutSuspended takes the role that highlighting has for top-level
+    ''' Paints one sub item. Selected takes the role that highlighting has for top-level
     ''' items.
     ''' </summary>
-    Public Overrides Sub PaintSubItem(ByVal e As TextPaintEventArgs2)
-        If DirectCast(e.GetPalette(), TabItemBase).LayoutSuspended Then
+    Public Overrides Sub PaintSubItem(ByVal e As SubItemPaintArgs)
+        If e.GetItem().Selected Then
             e.GetGraphics().FillRectangle(BrushPalette.GetBrush02(), e.GetBounds())
             ' The 4 px strip at X = 0 is filled after the full background so it stays on top. The
             ' order of the two fills matters.
             e.GetGraphics().FillRectangle(BrushPalette.GetBrush01(), 0, e.GetBounds().Y, 4, e.GetBounds().Height)
-        ElseIf e.GetTheme() = ItemState.Hover Then
+        ElseIf e.GetState() = ItemState.Hover Then
             e.GetGraphics().FillRectangle(BrushPalette.GetBrush04(), e.GetBounds())
         End If
 
         ' Image.
-        If DirectCast(e.GetPalette(), TabItemBase).Image IsNot Nothing Then
-            If DirectCast(e.GetPalette(), TabItemBase).Visible Then
-                e.GetGraphics().DrawImage(DirectCast(e.GetPalette(), TabItemBase).Image, e.GetInnerBounds())
+        If e.GetItem().Image IsNot Nothing Then
+            If e.GetItem().Visible Then
+                e.GetGraphics().DrawImage(e.GetItem().Image, e.GetImageBounds())
             Else
-                GradientPainter.DrawImage(e.GetGraphics(), DirectCast(e.GetPalette(), TabItemBase).Image, e.GetInnerBounds())
+                GradientPainter.DrawImage(e.GetGraphics(), e.GetItem().Image, e.GetImageBounds())
             End If
         End If
 
-        ' As in PaintItem, text is PaleGray for LayoutSuspended, LightGray otherwise, and
+        ' As in PaintItem, text is PaleGray for Selected, LightGray otherwise, and
         ' MediumGray when Visible is False.
-        If DirectCast(e.GetPalette(), TabItemBase).Visible Then
-            If DirectCast(e.GetPalette(), TabItemBase).LayoutSuspended Then
-                TextRenderer.DrawText(e.GetGraphics(), DirectCast(e.GetPalette(), TabItemBase).Text, e.GetPalette().ResolveFont(), e.GetTextBounds(), ThemeColors.PaleGray(), e.GetFormatFlags())
+        If e.GetItem().Visible Then
+            If e.GetItem().Selected Then
+                TextRenderer.DrawText(e.GetGraphics(), e.GetItem().Text, e.GetItem().ResolveFont(), e.GetTextBounds(), ThemeColors.PaleGray(), e.GetFormatFlags())
                 Return
             End If
 
-            TextRenderer.DrawText(e.GetGraphics(), DirectCast(e.GetPalette(), TabItemBase).Text, e.GetPalette().ResolveFont(), e.GetTextBounds(), ThemeColors.LightGray(), e.GetFormatFlags())
+            TextRenderer.DrawText(e.GetGraphics(), e.GetItem().Text, e.GetItem().ResolveFont(), e.GetTextBounds(), ThemeColors.LightGray(), e.GetFormatFlags())
             Return
         End If
 
-        TextRenderer.DrawText(e.GetGraphics(), DirectCast(e.GetPalette(), TabItemBase).Text, e.GetPalette().ResolveFont(), e.GetTextBounds(), ThemeColors.MediumGray(), e.GetFormatFlags())
+        TextRenderer.DrawText(e.GetGraphics(), e.GetItem().Text, e.GetItem().ResolveFont(), e.GetTextBounds(), ThemeColors.MediumGray(), e.GetFormatFlags())
     End Sub
 End Class

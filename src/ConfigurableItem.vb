@@ -1,19 +1,19 @@
 Imports System.ComponentModel
 
 ''' <summary>
-''' Tab item holding the text and attachment flags and the client and strip rectangles that the
-''' owning selector assigns.
+''' Tab item holding its drop-down flag, its sub items and the arrow rectangle that the owning
+''' selector assigns.
 ''' </summary>
 Friend NotInheritable Class ConfigurableItem
     Inherits TabItemBase
 
     Private _layoutSuspended As Boolean
-    Private _showText As Boolean
-    Private _isChecked As Boolean
+    Private _hasDropDown As Boolean
+    Private _expanded As Boolean
     Private _clientBounds As Rectangle
-    Private _stripBounds As Rectangle
+    Private _arrowBounds As Rectangle
     Private _dropDownMenu As DropDownMenu
-    Private Shadows ImageList As OwnedList
+    Private _subItems As OwnedList
 
     ''' <summary>
     ''' These start as True to match the DefaultValue attributes, so the designer does not serialize
@@ -21,22 +21,22 @@ Friend NotInheritable Class ConfigurableItem
     ''' </summary>
     Public Sub New()
         _layoutSuspended = True
-        _showText = True
-        ImageList = New OwnedList()
+        _hasDropDown = True
+        _subItems = New OwnedList()
     End Sub
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Property Tag As Boolean
+    Public Property Active As Boolean
         Get
-            ' When _showText is set, this reports IsAttached. Otherwise it reads the base
-            ' LayoutSuspended. The setter always writes the base value, never _layoutSuspended.
-            If _showText Then
-                Return IsAttached()
+            ' When _hasDropDown is set, this reports IsExpanded. Otherwise it reads the base
+            ' Selected. The setter always writes the base value, never _layoutSuspended.
+            If _hasDropDown Then
+                Return IsExpanded
             End If
-            Return MyBase.LayoutSuspended
+            Return MyBase.Selected
         End Get
         Set(value As Boolean)
-            MyBase.LayoutSuspended = value
+            MyBase.Selected = value
         End Set
     End Property
 
@@ -53,12 +53,12 @@ Friend NotInheritable Class ConfigurableItem
     End Property
 
     <DefaultValue(True)>
-    Public Property Text As Boolean
+    Public Property HasDropDown As Boolean
         Get
-            Return _showText
+            Return _hasDropDown
         End Get
         Set(value As Boolean)
-            _showText = value
+            _hasDropDown = value
             PerformHostLayout()
         End Set
     End Property
@@ -68,9 +68,9 @@ Friend NotInheritable Class ConfigurableItem
     ''' list. The list is created once in the constructor.
     ''' </summary>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Content)>
-    Public ReadOnly Property Visible As OwnedList
+    Public ReadOnly Property SubItems As OwnedList
         Get
-            Return ImageList
+            Return _subItems
         End Get
     End Property
 
@@ -82,47 +82,34 @@ Friend NotInheritable Class ConfigurableItem
         _clientBounds = value
     End Sub
 
-    Friend Function GetClipBounds() As Rectangle
-        Return _stripBounds
+    Friend Function GetArrowBounds() As Rectangle
+        Return _arrowBounds
     End Function
 
-    Friend Sub SetStripBounds(ByVal value As Rectangle)
-        _stripBounds = value
+    Friend Sub SetArrowBounds(ByVal value As Rectangle)
+        _arrowBounds = value
     End Sub
 
-    Friend Function IsAttached() As Boolean
-        ' True only while the base reports visible and the item has been marked checked.
-        If MyBase.Visible Then
-            Return _isChecked
-        End If
-        Return False
-    End Function
+    ''' <summary>
+    ''' The sub items are shown while the item is expanded through SetExpanded.
+    ''' </summary>
+    Friend ReadOnly Property IsExpanded As Boolean
+        Get
+            ' True only while the base reports visible and the item has been marked expanded.
+            If MyBase.Visible Then
+                Return _expanded
+            End If
+            Return False
+        End Get
+    End Property
 
-    Friend Sub SetChecked(ByVal value As Boolean)
-        _isChecked = value
+    Friend Sub SetExpanded(ByVal value As Boolean)
+        _expanded = value
     End Sub
 
     Friend ReadOnly Property HasChildren As Boolean
         Get
-            Return ImageList.Count > 0
-        End Get
-    End Property
-
-    ''' <summary>
-    ''' The sub items are shown while the item is checked through SetChecked.
-    ''' </summary>
-    Friend ReadOnly Property IsExpanded As Boolean
-        Get
-            Return IsAttached()
-        End Get
-    End Property
-
-    ''' <summary>
-    ''' True while the item is the host's selected item.
-    ''' </summary>
-    Friend ReadOnly Property IsHighlighted As Boolean
-        Get
-            Return MyBase.LayoutSuspended
+            Return _subItems.Count > 0
         End Get
     End Property
 
@@ -139,7 +126,7 @@ Friend NotInheritable Class ConfigurableItem
     ''' </summary>
     Public Sub Attach(ByVal owner As TabSelectorControl)
         MyBase.Attach(owner, True)
-        ImageList.SetOwner(Me)
+        _subItems.SetOwner(Me)
     End Sub
 
 End Class

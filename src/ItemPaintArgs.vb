@@ -1,8 +1,7 @@
 Imports System.ComponentModel
 
 ''' <summary>
-''' Field names and getter names differ, so each getter below states which constructor argument it
-''' returns. Nothing can change the values after construction.
+''' Holds one menu item's paint inputs. Nothing can change the values after construction.
 ''' </summary>
 <EditorBrowsable(EditorBrowsableState.Advanced)>
 Friend NotInheritable Class ItemPaintArgs
@@ -11,12 +10,12 @@ Friend NotInheritable Class ItemPaintArgs
 #Region " Private vars "
 
     Private _graphics As Graphics
-    Private _style As ItemState
-    Private _element As ConfigurableItem
+    Private _state As ItemState
+    Private _item As ConfigurableItem
     Private _bounds As Rectangle
-    Private _clipping As Rectangle
-    Private _content As Rectangle
-    Private _control As Rectangle
+    Private _imageBounds As Rectangle
+    Private _textBounds As Rectangle
+    Private _arrowBounds As Rectangle
     Private _flags As TextFormatFlags
 
 #End Region
@@ -24,25 +23,25 @@ Friend NotInheritable Class ItemPaintArgs
 #Region " Constructors "
 
     ''' <summary>
-    ''' The control parameter comes before content, so positional callers pass the outer rectangle
-    ''' sixth and the inner one seventh.
+    ''' The arrow bounds come before the text bounds, so positional callers pass the arrow sixth
+    ''' and the text seventh.
     ''' </summary>
     Public Sub New(ByVal g As Graphics,
-                   ByVal style As ItemState,
-                   ByVal element As ConfigurableItem,
+                   ByVal state As ItemState,
+                   ByVal item As ConfigurableItem,
                    ByVal bounds As Rectangle,
-                   ByVal clipping As Rectangle,
-                   ByVal control As Rectangle,
-                   ByVal content As Rectangle,
+                   ByVal imageBounds As Rectangle,
+                   ByVal arrowBounds As Rectangle,
+                   ByVal textBounds As Rectangle,
                    ByVal flags As TextFormatFlags)
 
         _graphics = g
-        _style = style
-        _element = element
+        _state = state
+        _item = item
         _bounds = bounds
-        _clipping = clipping
-        _control = control
-        _content = content
+        _imageBounds = imageBounds
+        _arrowBounds = arrowBounds
+        _textBounds = textBounds
         _flags = flags
 
     End Sub
@@ -60,21 +59,19 @@ Friend NotInheritable Class ItemPaintArgs
     End Function
 
     ''' <summary>
-    ''' Gets the style.
+    ''' Gets the state.
     ''' </summary>
-    ''' <returns>The style.</returns>
-    Public Function GetOwner() As ItemState
-        ' Returns the ItemState passed as style.
-        Return _style
+    ''' <returns>The state.</returns>
+    Public Function GetState() As ItemState
+        Return _state
     End Function
 
     ''' <summary>
-    ''' Gets the element.
+    ''' Gets the item.
     ''' </summary>
-    ''' <returns>The element.</returns>
-    Public Function GetStyle() As ConfigurableItem
-        ' Returns the ConfigurableItem passed as element, not an ItemState.
-        Return _element
+    ''' <returns>The item.</returns>
+    Public Function GetItem() As ConfigurableItem
+        Return _item
     End Function
 
     ''' <summary>
@@ -86,30 +83,27 @@ Friend NotInheritable Class ItemPaintArgs
     End Function
 
     ''' <summary>
-    ''' Gets the clipping.
+    ''' Gets the image bounds.
     ''' </summary>
-    ''' <returns>The clipping.</returns>
-    Public Function GetContentBounds() As Rectangle
-        ' Returns the clipping argument.
-        Return _clipping
+    ''' <returns>The image bounds.</returns>
+    Public Function GetImageBounds() As Rectangle
+        Return _imageBounds
     End Function
 
     ''' <summary>
-    ''' Gets the content.
+    ''' Gets the text bounds.
     ''' </summary>
-    ''' <returns>The content.</returns>
-    Public Function GetInnerBounds() As Rectangle
-        ' Returns the content argument, which is the seventh parameter.
-        Return _content
+    ''' <returns>The text bounds.</returns>
+    Public Function GetTextBounds() As Rectangle
+        Return _textBounds
     End Function
 
     ''' <summary>
-    ''' Gets the control.
+    ''' Gets the arrow bounds.
     ''' </summary>
-    ''' <returns>The control.</returns>
-    Public Function GetOuterBounds() As Rectangle
-        ' Returns the control argument, which is the sixth parameter.
-        Return _control
+    ''' <returns>The arrow bounds.</returns>
+    Public Function GetArrowBounds() As Rectangle
+        Return _arrowBounds
     End Function
 
     ''' <summary>

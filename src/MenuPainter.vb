@@ -1,5 +1,5 @@
 ''' <summary>
-''' Vertical menu whose items are painted by subclasses. Each item is a row; a checked item with sub
+''' Vertical menu whose items are painted by subclasses. Each item is a row; an expanded item with sub
 ''' items shows them as rows below it. A click on such an item opens or closes it, and a click on
 ''' any other row selects that row.
 ''' </summary>
@@ -11,13 +11,13 @@ Friend MustInherit Class MenuPainter
     Public MustOverride Sub PaintBackground(ByVal e As PaintEventArgs)
     Public MustOverride Sub PaintForeground(ByVal e As PaintEventArgs)
     Public MustOverride Sub PaintItem(ByVal e As ItemPaintArgs)
-    Public MustOverride Sub PaintSubItem(ByVal e As TextPaintEventArgs2)
+    Public MustOverride Sub PaintSubItem(ByVal e As SubItemPaintArgs)
 
     ''' <summary>
     ''' When False, items with sub items show no arrow and cannot be opened, and attached items
     ''' show no hover.
     ''' </summary>
-    Public Shadows Property Items As Boolean = True
+    Public Property ItemsEnabled As Boolean = True
 
     Protected Overrides Sub OnLayout(ByVal e As LayoutEventArgs)
         MyBase.OnLayout(e)
@@ -25,10 +25,10 @@ Friend MustInherit Class MenuPainter
         For Each box As ConfigurableItem In MyBase.Items
             y = LayoutRow(box, y, 8)
             ' The arrow box is a square at the right end of the row.
-            Dim row As Rectangle = DirectCast(box, TabItemBase).GetContentBounds()
-            box.SetStripBounds(New Rectangle(row.Right - row.Height, row.Y, row.Height, row.Height))
+            Dim row As Rectangle = box.GetContentBounds()
+            box.SetArrowBounds(New Rectangle(row.Right - row.Height, row.Y, row.Height, row.Height))
             If box.IsExpanded Then
-                For Each child As SurfaceBinder In box.Visible
+                For Each child As SurfaceBinder In box.SubItems
                     y = LayoutRow(child, y, 24)
                 Next
             End If
@@ -43,25 +43,24 @@ Friend MustInherit Class MenuPainter
     Private Function LayoutRow(ByVal item As TabItemBase, ByVal y As Integer, ByVal indent As Integer) As Integer
         Dim height As Integer = item.ResolveFont().Height + 12
         Dim textX As Integer = indent
-        item.SetClientBounds(Rectangle.Empty)
+        item.SetImageBounds(Rectangle.Empty)
         If item.Image IsNot Nothing Then
-            item.SetClientBounds(New Rectangle(indent, y + (height - 16) \ 2, 16, 16))
+            item.SetImageBounds(New Rectangle(indent, y + (height - 16) \ 2, 16, 16))
             textX += 16 + 6
         End If
         item.SetContentBounds(New Rectangle(0, y, Width, height))
         ' The text ends 5 pixels before the arrow box less 1 pixel a side, where the arrow is drawn.
-        item.SetStripBounds(New Rectangle(textX, y, Math.Max(0, Width - textX - height - 4), height))
+        item.SetTextBounds(New Rectangle(textX, y, Math.Max(0, Width - textX - height - 4), height))
         Return y + height
     End Function
 
     Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
         PaintBackground(e)
         For Each box As ConfigurableItem In MyBase.Items
-            Dim item As TabItemBase = box
-            PaintItem(New ItemPaintArgs(e.Graphics, box.GetItemState(), box, item.GetContentBounds(), item.GetClientBounds(), box.GetClipBounds(), item.GetStripBounds(), Flags))
+            PaintItem(New ItemPaintArgs(e.Graphics, box.GetItemState(), box, box.GetContentBounds(), box.GetImageBounds(), box.GetArrowBounds(), box.GetTextBounds(), Flags))
             If box.IsExpanded Then
-                For Each child As SurfaceBinder In box.Visible
-                    PaintSubItem(New TextPaintEventArgs2(e.Graphics, child.GetItemState(), child, child.GetContentBounds(), child.GetClientBounds(), child.GetStripBounds(), Flags))
+                For Each child As SurfaceBinder In box.SubItems
+                    PaintSubItem(New SubItemPaintArgs(e.Graphics, child.GetItemState(), child, child.GetContentBounds(), child.GetImageBounds(), child.GetTextBounds(), Flags))
                 Next
             End If
         Next
@@ -87,11 +86,11 @@ Friend MustInherit Class MenuPainter
             Return
         End If
         Dim box As ConfigurableItem = TryCast(item, ConfigurableItem)
-        If box IsNot Nothing AndAlso box.HasChildren AndAlso Items Then
-            box.SetChecked(Not box.IsExpanded)
+        If box IsNot Nothing AndAlso box.HasChildren AndAlso ItemsEnabled Then
+            box.SetExpanded(Not box.IsExpanded)
             PerformLayout()
         Else
-            item.ResumeLayout()
+            item.Select()
         End If
     End Sub
 
@@ -101,11 +100,11 @@ Friend MustInherit Class MenuPainter
     ''' </summary>
     Private Function ItemAt(ByVal location As Point) As TabItemBase
         For Each box As ConfigurableItem In MyBase.Items
-            If DirectCast(box, TabItemBase).GetContentBounds().Contains(location) Then
+            If box.GetContentBounds().Contains(location) Then
                 Return box
             End If
             If box.IsExpanded Then
-                For Each child As SurfaceBinder In box.Visible
+                For Each child As SurfaceBinder In box.SubItems
                     If child.GetContentBounds().Contains(location) Then
                         Return child
                     End If

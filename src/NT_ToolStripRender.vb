@@ -86,10 +86,10 @@ Friend MustInherit Class CustomMenuStripBase
 
 #Region "Privates"
 
-	Private itemPadding As Padding
-	Private dropDownItemPadding As Padding
+	Private _itemPadding As Padding
+	Private _dropDownItemPadding As Padding
 	Private textFlags As TextFormatFlags
-	Private dropDownOffset As Point
+	Private _dropDownOffset As Point
 
 #End Region
 
@@ -109,42 +109,42 @@ Friend MustInherit Class CustomMenuStripBase
 	''' </summary>
 	Public Sub New()
 		textFlags = TextFormatFlags.SingleLine Or TextFormatFlags.EndEllipsis
-		itemPadding = New Padding(7, 7, 7, 7)
-		dropDownItemPadding = New Padding(2, 2, 2, 2)
-		dropDownOffset = New Point(-1, 0)
+		_itemPadding = New Padding(7, 7, 7, 7)
+		_dropDownItemPadding = New Padding(2, 2, 2, 2)
+		_dropDownOffset = New Point(-1, 0)
 	End Sub
 
 #Region "Properties"
 
 	<Category("Layout")>
-	Public Shadows Property Items() As Point
+	Public Property DropDownOffset() As Point
 		Get
-			Return Me.dropDownOffset
+			Return Me._dropDownOffset
 		End Get
 		Set(value As Point)
-			Me.dropDownOffset = value
+			Me._dropDownOffset = value
 		End Set
 	End Property
 
 	<Category("Layout")>
-	Public Shadows Property Images() As Padding
+	Public Property ItemPadding() As Padding
 		Get
-			Return Me.itemPadding
+			Return Me._itemPadding
 		End Get
 		Set(value As Padding)
-			itemPadding = value
+			_itemPadding = value
 			' Padding changes each item's width and position, so layout is re-run at once.
 			MyBase.PerformLayout()
 		End Set
 	End Property
 
 	<Category("Layout")>
-	Public Shadows Property StateImages() As Padding
+	Public Property DropDownItemPadding() As Padding
 		Get
-			Return Me.dropDownItemPadding
+			Return Me._dropDownItemPadding
 		End Get
 		Set(value As Padding)
-			dropDownItemPadding = value
+			_dropDownItemPadding = value
 			MyBase.PerformLayout()
 		End Set
 	End Property
@@ -169,7 +169,7 @@ Friend MustInherit Class CustomMenuStripBase
 		For Each box As ConfigurableItem In MyBase.Items
 			Dim state As ItemState = box.GetItemState()
 
-			Dim args As New ItemPaintArgs(g, state, box, DirectCast(box, TabItemBase).GetContentBounds(), box.GetClientBounds(), box.GetClipBounds(), box.GetStripBounds(), textFlags)
+			Dim args As New ItemPaintArgs(g, state, box, box.GetContentBounds(), box.GetImageBounds(), box.GetArrowBounds(), box.GetTextBounds(), textFlags)
 
 			' Draw
 			PaintMenuItem(args)
@@ -203,30 +203,30 @@ Friend MustInherit Class CustomMenuStripBase
 			Dim imgSize As Size = Size.Empty
 
 			' Textsize
-			Dim textSize As Size = TextRenderer.MeasureText(DirectCast(box, TabItemBase).Text, box.ResolveFont())
+			Dim textSize As Size = TextRenderer.MeasureText(box.Text, box.ResolveFont())
 
 			Dim checkWidth As Integer = 0
-			' When box.Text is set, a 14-pixel check area is reserved. Such items open a drop-down
+			' When box.HasDropDown is set, a 14-pixel check area is reserved. Such items open a drop-down
 			' on click.
-			If box.Text Then
+			If box.HasDropDown Then
 				checkWidth = noIconSize.Width
 			End If
 
-			If DirectCast(box, TabItemBase).Image IsNot Nothing Then
-				imgSize = DirectCast(box, TabItemBase).Image.Size
+			If box.Image IsNot Nothing Then
+				imgSize = box.Image.Size
 			End If
 
 			Dim totalWidth As Integer = textSize.Width + imgSize.Width + checkWidth
 
 			' Calculate bounds
-			Dim scrollControlArea As New Rectangle(x, 0, totalWidth + Me.Images.Right + Me.Images.Left, Height)
-			Dim paddingBounds As New Rectangle(scrollControlArea.X + Me.Images.Left, Me.Images.Top, scrollControlArea.Width - Me.Images.Left - Me.Images.Right, scrollControlArea.Height - Me.Images.Top - Me.Images.Bottom)
+			Dim scrollControlArea As New Rectangle(x, 0, totalWidth + Me.ItemPadding.Right + Me.ItemPadding.Left, Height)
+			Dim paddingBounds As New Rectangle(scrollControlArea.X + Me.ItemPadding.Left, Me.ItemPadding.Top, scrollControlArea.Width - Me.ItemPadding.Left - Me.ItemPadding.Right, scrollControlArea.Height - Me.ItemPadding.Top - Me.ItemPadding.Bottom)
 
 			Dim iconBound As Rectangle = Rectangle.Empty, checkBound As Rectangle = Rectangle.Empty
 			Dim textXoffset As Integer = 0
 
 			' Icon
-			If DirectCast(box, TabItemBase).Image IsNot Nothing Then
+			If box.Image IsNot Nothing Then
 				' Vertically centred in the padded area: top + half its height - half the image
 				' height.
 				iconBound = New Rectangle(paddingBounds.X, paddingBounds.Y + paddingBounds.Height \ 2 - imgSize.Height \ 2, imgSize.Width, imgSize.Height)
@@ -234,7 +234,7 @@ Friend MustInherit Class CustomMenuStripBase
 			End If
 
 			' CheckMark
-			If box.Text Then
+			If box.HasDropDown Then
 				checkBound = New Rectangle(paddingBounds.Right - noIconSize.Width, paddingBounds.Y + paddingBounds.Height \ 2 - noIconSize.Height \ 2, noIconSize.Width, noIconSize.Height)
 			End If
 
@@ -243,10 +243,10 @@ Friend MustInherit Class CustomMenuStripBase
 			Dim textBound As New Rectangle(txtX, paddingBounds.Y + paddingBounds.Height \ 2 - textSize.Height \ 2, textSize.Width, textSize.Height)
 
 			' Set data
-			DirectCast(box, TabItemBase).SetContentBounds(scrollControlArea)
-			DirectCast(box, TabItemBase).SetStripBounds(textBound)
-			box.SetStripBounds(checkBound)
-			DirectCast(box, TabItemBase).SetClientBounds(iconBound)
+			box.SetContentBounds(scrollControlArea)
+			box.SetTextBounds(textBound)
+			box.SetArrowBounds(checkBound)
+			box.SetImageBounds(iconBound)
 
 			x += scrollControlArea.Width
 		Next box
@@ -260,7 +260,7 @@ Friend MustInherit Class CustomMenuStripBase
 		Dim box As ConfigurableItem = BoxContainingPoint(e.Location)
 
 		' Hidden items act like empty space and never show hover.
-		If box Is Nothing OrElse Not DirectCast(box, TabItemBase).Visible Then
+		If box Is Nothing OrElse Not box.Visible Then
 			MyBase.SetHoveredItem(Nothing)
 			Return
 		End If
@@ -274,15 +274,15 @@ Friend MustInherit Class CustomMenuStripBase
 		If box Is Nothing Then
 			Return
 		End If
-		If Not DirectCast(box, TabItemBase).Visible Then
+		If Not box.Visible Then
 			Return
 		End If
 
-		If box.Text Then
+		If box.HasDropDown Then
 			' If type is menu, toggle it
 			OpenDropDown(box)
 		Else
-			box.Tag = True
+			box.Active = True
 		End If
 	End Sub
 
@@ -296,7 +296,7 @@ Friend MustInherit Class CustomMenuStripBase
 	''' </summary>
 	Private Function BoxContainingPoint(location As Point) As ConfigurableItem
 		For Each box As ConfigurableItem In MyBase.Items
-			If DirectCast(box, TabItemBase).GetContentBounds().Contains(location) Then
+			If box.GetContentBounds().Contains(location) Then
 				Return box
 			End If
 		Next box
@@ -307,16 +307,16 @@ Friend MustInherit Class CustomMenuStripBase
 	''' <summary>
 	''' Found by the designer through its name, so it must match the property name.
 	''' </summary>
-	Private Function ShouldSerializeItems() As Boolean
-		Return Not (Me.dropDownOffset = New Point(-1, 0))
+	Private Function ShouldSerializeDropDownOffset() As Boolean
+		Return Not (Me._dropDownOffset = New Point(-1, 0))
 	End Function
 
-	Private Function ShouldSerializeImages() As Boolean
-		Return Not (Me.itemPadding = New Padding(7, 7, 7, 7))
+	Private Function ShouldSerializeItemPadding() As Boolean
+		Return Not (Me._itemPadding = New Padding(7, 7, 7, 7))
 	End Function
 
-	Private Function ShouldSerializeStateImages() As Boolean
-		Return Not (Me.dropDownItemPadding = New Padding(2, 2, 2, 2))
+	Private Function ShouldSerializeDropDownItemPadding() As Boolean
+		Return Not (Me._dropDownItemPadding = New Padding(2, 2, 2, 2))
 	End Function
 
 #End Region
@@ -325,12 +325,12 @@ Friend MustInherit Class CustomMenuStripBase
 
 	Private Sub OpenDropDown(box As ConfigurableItem)
 		' An item with no children gets no menu and is not marked checked.
-		If box.Visible.Count = 0 Then
+		If box.SubItems.Count = 0 Then
 			Return
 		End If ' No children
 
 		' Stays checked while the menu is open. The Closing handler clears it.
-		DirectCast(box, TabItemBase).SetChecked(True)
+		box.SetChecked(True)
 		Dim m As DropDownMenu
 		' The menu is built once per item and cached, so handlers are attached only once and
 		' reopening adds no duplicates.
@@ -341,9 +341,9 @@ Friend MustInherit Class CustomMenuStripBase
 			' Back-reference the handlers use to find the owning item.
 			m.Tag = box
 
-			AddHandler m.Closing, AddressOf dDropDown_Closing
-			AddHandler m.VisibleChanged, AddressOf dDropDown_VisibleChanged
-			AddHandler m.ItemClicked, AddressOf dDropDown_ItemClicked
+			AddHandler m.Closing, AddressOf DropDown_Closing
+			AddHandler m.VisibleChanged, AddressOf DropDown_VisibleChanged
+			AddHandler m.ItemClicked, AddressOf DropDown_ItemClicked
 
 			m.AddRenderHandler(New DropDownMenu.BackgroundHandler(AddressOf PaintBackground))
 			m.AddRenderHandler(New DropDownMenu.BorderHandler(AddressOf PaintBorder))
@@ -358,18 +358,18 @@ Friend MustInherit Class CustomMenuStripBase
 		' Update items each time, because they may have changed
 		m.Font = box.ResolveFont()
 
-		' Rebuilt on every open in the same order as box.Visible, which ItemClicked relies on to
+		' Rebuilt on every open in the same order as box.SubItems, which ItemClicked relies on to
 		' map positions.
 		m.Items.Clear()
 
 		Dim showImageMargin As Boolean = False
-		For Each i As SurfaceBinder In box.Visible
-			Dim tsi As ToolStripItem = m.Items.Add(DirectCast(i, TabItemBase).Text)
-			tsi.Enabled = DirectCast(i, TabItemBase).Visible
-			tsi.Padding = Me.StateImages
-			tsi.Image = DirectCast(i, TabItemBase).Image
+		For Each i As SurfaceBinder In box.SubItems
+			Dim tsi As ToolStripItem = m.Items.Add(i.Text)
+			tsi.Enabled = i.Visible
+			tsi.Padding = Me.DropDownItemPadding
+			tsi.Image = i.Image
 
-			If DirectCast(i, TabItemBase).Image IsNot Nothing Then
+			If i.Image IsNot Nothing Then
 				showImageMargin = True
 			End If
 		Next i
@@ -379,16 +379,16 @@ Friend MustInherit Class CustomMenuStripBase
 
 		' At least 16 pixels wider than the item, e.g. an 84-pixel item gives a menu at least 100
 		' wide.
-		m.MinimumSize = New Size(DirectCast(box, TabItemBase).GetContentBounds().Width + 16, 0)
+		m.MinimumSize = New Size(box.GetContentBounds().Width + 16, 0)
 
 		' Show
-		Dim p As New Point(DirectCast(box, TabItemBase).GetContentBounds().X + Me.dropDownOffset.X, DirectCast(box, TabItemBase).GetContentBounds().Bottom + Me.dropDownOffset.Y)
+		Dim p As New Point(box.GetContentBounds().X + Me._dropDownOffset.X, box.GetContentBounds().Bottom + Me._dropDownOffset.Y)
 		' Opens below the item's bottom-left corner, shifted by the offset. The default (-1, 0)
 		' moves it one pixel left.
 		m.Show(PointToScreen(p))
 	End Sub
 
-	Private Sub dDropDown_VisibleChanged(sender As Object, e As EventArgs)
+	Private Sub DropDown_VisibleChanged(sender As Object, e As EventArgs)
 		Dim m As DropDownMenu = CType(sender, DropDownMenu)
 
 		If m.Visible Then
@@ -396,26 +396,26 @@ Friend MustInherit Class CustomMenuStripBase
 		End If
 	End Sub
 
-	Private Sub dDropDown_Closing(sender As Object, e As ToolStripDropDownClosingEventArgs)
+	Private Sub DropDown_Closing(sender As Object, e As ToolStripDropDownClosingEventArgs)
 		Dim m As DropDownMenu = CType(sender, DropDownMenu)
 
 		NativeMethods.AnimateWindow(m.Handle, 75, 65544)
 
-		DirectCast(CType(m.Tag, ConfigurableItem), TabItemBase).SetChecked(False)
+		CType(m.Tag, ConfigurableItem).SetChecked(False)
 
 		' Post repaint, as items don't "unhover" otherwise
 		Invalidate()
 	End Sub
 
-	Private Sub dDropDown_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs)
+	Private Sub DropDown_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs)
 		Dim m As DropDownMenu = CType(sender, DropDownMenu)
 		Dim box As ConfigurableItem = CType(m.Tag, ConfigurableItem)
 
-		' The index in m.Items equals the child's index in box.Visible because both share the
+		' The index in m.Items equals the child's index in box.SubItems because both share the
 		' order set in OpenDropDown.
 		For i As Integer = 0 To m.Items.Count - 1
 			If m.Items(i) Is e.ClickedItem Then
-				box.Visible(i).ResumeLayout()
+				box.SubItems(i).Select()
 				Exit For
 			End If
 		Next i

@@ -2,7 +2,7 @@ Partial Friend NotInheritable Class OwnedList
     Implements IList
 
     Private items As New List(Of SurfaceBinder)
-    Private hx As ConfigurableItem
+    Private _owner As ConfigurableItem
 
 #Region "IList stuff for WinForms Controls"
     Public ReadOnly Property Count As Integer Implements ICollection.Count
@@ -47,7 +47,7 @@ Partial Friend NotInheritable Class OwnedList
                 Throw New ArgumentOutOfRangeException(ResourceStrings.GetString(1790375835))
             End If
             items(index) = value
-            value.SetHost(hx)
+            value.SetParentItem(_owner)
         End Set
     End Property
 
@@ -84,7 +84,7 @@ Partial Friend NotInheritable Class OwnedList
 
     Public Function AddItem(ByVal item As SurfaceBinder) As SurfaceBinder
         items.Add(item)
-        item.SetHost(hx)
+        item.SetParentItem(_owner)
         Return item
     End Function
 
@@ -107,7 +107,7 @@ Partial Friend NotInheritable Class OwnedList
             Throw New ArgumentOutOfRangeException(ResourceStrings.GetString(1790375822))
         End If
         items.Insert(index, item)
-        item.SetHost(hx)
+        item.SetParentItem(_owner)
     End Sub
 
     ''' <summary>
@@ -202,11 +202,11 @@ Partial Friend NotInheritable Class OwnedList
     ''' owner was known get the same host as later ones.
     ''' </summary>
     Friend Sub SetOwner(ByVal owner As ConfigurableItem)
-        hx = owner
-        ' SetHost must not add or remove items here, because changing a List while For Each walks
+        _owner = owner
+        ' SetParentItem must not add or remove items here, because changing a List while For Each walks
         ' it makes the next step throw.
         For Each item As SurfaceBinder In items
-            item.SetHost(hx)
+            item.SetParentItem(_owner)
         Next
     End Sub
 End Class

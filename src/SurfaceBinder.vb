@@ -4,16 +4,16 @@
 Friend NotInheritable Class SurfaceBinder
     Inherits TabItemBase
 
-    Private m_host As ConfigurableItem
+    Private m_parentItem As ConfigurableItem
 
-    Public Function GetHost2() As ConfigurableItem
-        Return m_host
+    Public Function GetParentItem() As ConfigurableItem
+        Return m_parentItem
     End Function
 
-    Friend Sub SetHost(ByVal host As ConfigurableItem)
+    Friend Sub SetParentItem(ByVal host As ConfigurableItem)
         ' Nothing is ignored and the previous host, if any, is kept.
         If host IsNot Nothing Then
-            m_host = host
+            m_parentItem = host
             ' Attaches to the host's own host object, not to the configurable item itself.
             MyBase.Attach(host.GetHost(), False)
         End If

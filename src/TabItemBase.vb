@@ -33,26 +33,26 @@ Friend MustInherit Class TabItemBase
 		End Set
 	End Property
 
-	Private _layoutSuspended As Boolean
+	Private _selected As Boolean
 	<DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), _
 	Browsable(False)> _
-	Public Property LayoutSuspended() As Boolean
+	Public Property Selected() As Boolean
 		Get
-			' An item that is not visible never reports layout as suspended, whatever the stored
-			' flag holds.
+			' An item that is not visible never reports itself selected, whatever the stored flag
+			' holds.
 			If Not (Me.Visible) Then Return False
-			Return _layoutSuspended
+			Return _selected
 		End Get
 		Set(ByVal value As Boolean)
 			' Only a real change acts, so setting the same value again neither selects the item
 			' nor repaints.
-			If (_layoutSuspended <> value) Then
+			If (_selected <> value) Then
 
-				_layoutSuspended = value
+				_selected = value
 				' Turning the flag on makes this item the host's selected item; turning it off
 				' only repaints.
-				If (_layoutSuspended) Then
-					AttachToHost()
+				If (_selected) Then
+					SelectInHost()
 				End If
 
 				InvalidateHost()
@@ -236,20 +236,20 @@ Friend MustInherit Class TabItemBase
 		End Set
 	End Property
 
-	Private _clientBounds As Rectangle
-	Friend Function GetClientBounds() As Rectangle
-		Return _clientBounds
+	Private _imageBounds As Rectangle
+	Friend Function GetImageBounds() As Rectangle
+		Return _imageBounds
 	End Function
-	Friend Sub SetClientBounds(ByVal value As Rectangle)
-		_clientBounds = value
+	Friend Sub SetImageBounds(ByVal value As Rectangle)
+		_imageBounds = value
 	End Sub
 
-	Private _stripBounds As Rectangle
-	Friend Function GetStripBounds() As Rectangle
-		Return _stripBounds
+	Private _textBounds As Rectangle
+	Friend Function GetTextBounds() As Rectangle
+		Return _textBounds
 	End Function
-	Friend Sub SetStripBounds(ByVal value As Rectangle)
-		_stripBounds = value
+	Friend Sub SetTextBounds(ByVal value As Rectangle)
+		_textBounds = value
 	End Sub
 
 	Private _contentBounds As Rectangle
@@ -338,7 +338,7 @@ Friend MustInherit Class TabItemBase
 		If Not (_host Is Nothing) Then
 			If (_attached) Then
 				If TypeOf _host Is MenuPainter Then
-					Return DirectCast(_host, MenuPainter).Items
+					Return DirectCast(_host, MenuPainter).ItemsEnabled
 				End If
 				Return True
 			End If
@@ -390,7 +390,7 @@ Friend MustInherit Class TabItemBase
 		End If
 	End Sub
 
-	Protected Sub AttachToHost()
+	Protected Sub SelectInHost()
 		If Not (_host Is Nothing) Then
 			_host.SetSelectedItem(Me, True)
 		End If
@@ -407,9 +407,9 @@ Friend MustInherit Class TabItemBase
 		Return ItemState.Normal
 	End Function
 
-	Public Sub ResumeLayout()
-		' This sets LayoutSuspended to True, which on a change selects the item in the host.
-		Me.LayoutSuspended = True
+	Public Sub [Select]()
+		' This sets Selected to True, which on a change selects the item in the host.
+		Me.Selected = True
 	End Sub
 
 End Class

@@ -48,10 +48,10 @@ Friend MustInherit Class TabSelectorControl
         If value Then
             For Each box As ConfigurableItem In Items
                 Dim rows As New List(Of TabItemBase) From {box}
-                rows.AddRange(box.Visible.Cast(Of TabItemBase)())
+                rows.AddRange(box.SubItems.Cast(Of TabItemBase)())
                 For Each other As TabItemBase In rows
                     If other IsNot item Then
-                        other.LayoutSuspended = False
+                        other.Selected = False
                     End If
                 Next
             Next

@@ -74,37 +74,37 @@ Public Class ControlTests
             Dim first As New ConfigurableItem()
             Dim second As New ConfigurableItem()
             Dim child As New SurfaceBinder()
-            first.Visible.AddItem(child)
-            DirectCast(menu, TabSelectorControl).Items.Add(first)
-            DirectCast(menu, TabSelectorControl).Items.Add(second)
+            first.SubItems.AddItem(child)
+            menu.Items.Add(first)
+            menu.Items.Add(second)
             menu.PerformLayout()
-            Dim firstRow As Rectangle = DirectCast(first, TabItemBase).GetContentBounds()
-            Dim secondRow As Rectangle = DirectCast(second, TabItemBase).GetContentBounds()
+            Dim firstRow As Rectangle = first.GetContentBounds()
+            Dim secondRow As Rectangle = second.GetContentBounds()
             Assert.Equal(firstRow.Bottom, secondRow.Y)
 
             Send(menu, "OnMouseMove", secondRow.Location)
             Assert.Equal(ItemState.Hover, second.GetItemState())
             Send(menu, "OnMouseMove", firstRow.Location)
             Assert.Equal(ItemState.Normal, second.GetItemState())
-            DirectCast(second, TabItemBase).Visible = False
+            second.Visible = False
             Send(menu, "OnMouseMove", secondRow.Location)
             Assert.Equal(ItemState.Normal, second.GetItemState())
-            DirectCast(second, TabItemBase).Visible = True
-            Assert.Equal(second.GetClipBounds().X + 1, DirectCast(second, TabItemBase).GetStripBounds().Right + 5)
+            second.Visible = True
+            Assert.Equal(second.GetArrowBounds().X + 1, second.GetTextBounds().Right + 5)
 
             Send(menu, "OnMouseDown", secondRow.Location)
-            Assert.True(second.IsHighlighted)
+            Assert.True(second.Selected)
             Send(menu, "OnMouseDown", firstRow.Location)
             Assert.True(first.IsExpanded)
-            Assert.False(first.IsHighlighted)
+            Assert.False(first.Selected)
             Assert.Equal(firstRow.Bottom, child.GetContentBounds().Y)
-            Assert.Equal(child.GetContentBounds().Bottom, DirectCast(second, TabItemBase).GetContentBounds().Y)
+            Assert.Equal(child.GetContentBounds().Bottom, second.GetContentBounds().Y)
 
             Send(menu, "OnMouseDown", child.GetContentBounds().Location)
-            Assert.True(DirectCast(child, TabItemBase).LayoutSuspended)
-            Assert.False(second.IsHighlighted)
-            first.ResumeLayout()
-            Assert.False(DirectCast(child, TabItemBase).LayoutSuspended)
+            Assert.True(child.Selected)
+            Assert.False(second.Selected)
+            first.Select()
+            Assert.False(child.Selected)
         End Using
     End Sub
 
@@ -112,10 +112,10 @@ Public Class ControlTests
     Public Sub SubItemListInsertsUpToItsEnd()
         Dim owner As New ConfigurableItem()
         Dim last As New SurfaceBinder()
-        owner.Visible.InsertItem(0, New SurfaceBinder())
-        owner.Visible.InsertItem(1, last)
-        Assert.Equal(1, owner.Visible.IndexOfItem(last))
-        Assert.Throws(Of ArgumentOutOfRangeException)(Sub() owner.Visible.InsertItem(3, New SurfaceBinder()))
+        owner.SubItems.InsertItem(0, New SurfaceBinder())
+        owner.SubItems.InsertItem(1, last)
+        Assert.Equal(1, owner.SubItems.IndexOfItem(last))
+        Assert.Throws(Of ArgumentOutOfRangeException)(Sub() owner.SubItems.InsertItem(3, New SurfaceBinder()))
     End Sub
 
     ''' <summary>
@@ -126,10 +126,10 @@ Public Class ControlTests
     Public Sub MenuStripGivesTheIconAreaOnlyToItemsWithAnImage()
         Using strip As New PlainMenuStrip() With {.Size = New Size(300, 30)}
             Dim plain As New ConfigurableItem()
-            DirectCast(strip, TabSelectorControl).Images = New ImageList()
-            DirectCast(strip, TabSelectorControl).Items.Add(plain)
+            strip.Images = New ImageList()
+            strip.Items.Add(plain)
             strip.PerformLayout()
-            Assert.Equal(DirectCast(plain, TabItemBase).GetContentBounds().X + 7, DirectCast(plain, TabItemBase).GetStripBounds().X)
+            Assert.Equal(plain.GetContentBounds().X + 7, plain.GetTextBounds().X)
         End Using
     End Sub
 

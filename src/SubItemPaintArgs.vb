@@ -5,15 +5,15 @@ Imports System.ComponentModel
 ''' only through the getters.
 ''' </summary>
 <EditorBrowsable(EditorBrowsableState.Advanced)>
-Friend NotInheritable Class TextPaintEventArgs2
+Friend NotInheritable Class SubItemPaintArgs
     Inherits EventArgs
 
-    Public Sub New(g As Graphics, state As ItemState, binder As SurfaceBinder, bounds As Rectangle, innerBounds As Rectangle, textBounds As Rectangle, textFormat As TextFormatFlags)
+    Public Sub New(g As Graphics, state As ItemState, item As SurfaceBinder, bounds As Rectangle, imageBounds As Rectangle, textBounds As Rectangle, textFormat As TextFormatFlags)
         Me.g = g
         Me.state = state
-        Me.binder = binder
+        Me.item = item
         Me.bounds = bounds
-        Me.innerBounds = innerBounds
+        Me.imageBounds = imageBounds
         Me.textBounds = textBounds
         Me.textFormat = textFormat
     End Sub
@@ -24,19 +24,13 @@ Friend NotInheritable Class TextPaintEventArgs2
     End Function
 
 
-    ''' <summary>
-    ''' Returns the state passed as state.
-    ''' </summary>
-    Public Function GetTheme() As ItemState
+    Public Function GetState() As ItemState
         Return state
     End Function
 
 
-    ''' <summary>
-    ''' Returns the binder passed as binder.
-    ''' </summary>
-    Public Function GetPalette() As SurfaceBinder
-        Return binder
+    Public Function GetItem() As SurfaceBinder
+        Return item
     End Function
 
 
@@ -45,8 +39,8 @@ Friend NotInheritable Class TextPaintEventArgs2
     End Function
 
 
-    Public Function GetInnerBounds() As Rectangle
-        Return innerBounds
+    Public Function GetImageBounds() As Rectangle
+        Return imageBounds
     End Function
 
 
@@ -63,8 +57,8 @@ Friend NotInheritable Class TextPaintEventArgs2
     Private g As Graphics
     Private state As ItemState
     Private bounds As Rectangle
-    Private innerBounds As Rectangle
+    Private imageBounds As Rectangle
     Private textBounds As Rectangle
     Private textFormat As TextFormatFlags
-    Private binder As SurfaceBinder
+    Private item As SurfaceBinder
 End Class
