@@ -60,9 +60,7 @@ Friend MustInherit Class CustomFlatButtonBase : Inherits Button
         ' Called before the bounds and flags are read into the paint args, so keep this order.
         Me.painter.Layout(e)
         Dim state As ItemState = Me.GetState()
-        Dim params As ComboButtonPaintArgs = New ComboButtonPaintArgs(e.Graphics, state, Me.painter.GetImageBounds(), Me.painter.GetTextBounds(), Me.painter.GetTextFlags())
-
-        Me.PaintButton(params)
+        Me.PaintButton(New ComboButtonPaintArgs(e.Graphics, state, Me.painter.GetImageBounds(), Me.painter.GetTextBounds(), Me.painter.GetTextFlags()))
 
     End Sub
 

@@ -80,12 +80,10 @@ Friend MustInherit Class FlatCheckBoxBase
 
         Dim state As ItemState = GetState()
 
-        Dim button As New TextRenderArgs(
+        DrawContent(New TextRenderArgs(
             pe.Graphics, state,
             painter.GetGlyphBounds(), painter.GetImageBounds(),
-            painter.GetTextBounds(), painter.GetTextFlags())
-
-        DrawContent(button)
+            painter.GetTextBounds(), painter.GetTextFlags()))
 
     End Sub
 
