@@ -125,11 +125,11 @@ Friend NotInheritable Class BalloonPainter : Inherits CustomToolTip
         ' ToolTipIcon.None, or any other value, draws no icon.
         Select Case MyBase.ToolTipIcon
             Case ToolTipIcon.Warning
-                iconImage = Resources2.GetBanner()
+                iconImage = ToolTipIcons.GetWarningIcon()
             Case ToolTipIcon.Info
-                iconImage = Resources2.GetImage()
+                iconImage = ToolTipIcons.GetInfoIcon()
             Case ToolTipIcon.Error
-                iconImage = Resources2.GetIcon()
+                iconImage = ToolTipIcons.GetErrorIcon()
         End Select
 
         If iconImage IsNot Nothing Then

@@ -1,7 +1,7 @@
 <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "4.0.0.0"),
  Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),
  Global.Microsoft.VisualBasic.HideModuleNameAttribute()>
-Friend Module Resources2
+Friend Module ToolTipIcons
 
     ''' <summary>
     ''' Created on first use by GetResourceManager and reused afterwards.
@@ -15,7 +15,7 @@ Friend Module Resources2
 
     Friend Function GetResourceManager() As Global.System.Resources.ResourceManager
         If resourceMan Is Nothing Then
-            resourceMan = New Global.System.Resources.ResourceManager(ResourceStrings.GetString(1790375411), GetType(Resources2).Assembly)
+            resourceMan = New Global.System.Resources.ResourceManager(ResourceStrings.GetString(1790375411), GetType(ToolTipIcons).Assembly)
         End If
         Return resourceMan
     End Function
@@ -31,17 +31,17 @@ Friend Module Resources2
         resourceCulture = value
     End Sub
 
-    Friend Function GetIcon() As System.Drawing.Bitmap
+    Friend Function GetErrorIcon() As System.Drawing.Bitmap
         ' GetObject returns Nothing when the resource is absent. A resource that is present but
         ' not a Bitmap makes CType throw InvalidCastException.
         Return CType(GetResourceManager().GetObject(ResourceStrings.GetString(1790375401), resourceCulture), System.Drawing.Bitmap)
     End Function
 
-    Friend Function GetImage() As System.Drawing.Bitmap
+    Friend Function GetInfoIcon() As System.Drawing.Bitmap
         Return CType(GetResourceManager().GetObject(ResourceStrings.GetString(1790375321), resourceCulture), System.Drawing.Bitmap)
     End Function
 
-    Friend Function GetBanner() As System.Drawing.Bitmap
+    Friend Function GetWarningIcon() As System.Drawing.Bitmap
         Return CType(GetResourceManager().GetObject(ResourceStrings.GetString(1790375304), resourceCulture), System.Drawing.Bitmap)
     End Function
 End Module
