@@ -14,8 +14,7 @@ Friend NotInheritable Class LocalizedResources
     '''</summary>
     Friend Shared Function GetResourceManager() As Global.System.Resources.ResourceManager
         If (Object.ReferenceEquals(resourceMan, Nothing)) Then
-            Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager(ResourceStrings.GetString(1790374484), GetType(LocalizedResources).Assembly)
-            resourceMan = temp
+            resourceMan = New Global.System.Resources.ResourceManager(ResourceStrings.GetString(1790374484), GetType(LocalizedResources).Assembly)
         End If
         Return resourceMan
     End Function

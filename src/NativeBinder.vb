@@ -34,9 +34,7 @@ Friend NotInheritable Class NativeBinder
         Dim bindFlags As BindingFlags = If(nonPublic, BindingFlags.NonPublic, BindingFlags.Public)
 
         Dim mi As MethodInfo = targetType.GetMethod(methodName, BindingFlags.Instance Or bindFlags)
-        Dim d As [Delegate] = [Delegate].CreateDelegate(delegateType, target, mi)
-
-        Return d
+        Return [Delegate].CreateDelegate(delegateType, target, mi)
 
     End Function
 
