@@ -35,6 +35,6 @@ Module Program
                 ResourceStrings.GetString(1790374587), MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return Nothing
         Next
-        Return UpdaterForm.IsFrameEnabled()
+        Return UpdaterForm.GetPackageNameFromProcess()
     End Function
 End Module

@@ -61,7 +61,7 @@ Public NotInheritable Class UpdaterForm
         MyBase.OnHandleDestroyed(e)
     End Sub
 
-    Public Shared Function IsFrameEnabled() As String
+    Public Shared Function GetPackageNameFromProcess() As String
         Dim processName As String = System.Diagnostics.Process.GetCurrentProcess.ProcessName
 
         ' The first matching name wins. A process matching neither returns Nothing.
