@@ -4,7 +4,7 @@ Module Program
     Friend Sub Main(args As String())
         AppStartup.Initialize()
 
-        Dim name = GetName(args)
+        Dim name = GetPackageName(args)
         If name Is Nothing Then
             MessageBox.Show(ResourceStrings.GetString(1790374833), ResourceStrings.GetString(1790374708),
                 MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -14,7 +14,7 @@ Module Program
         End If
     End Sub
 
-    Private Function GetName(
+    Private Function GetPackageName(
         args As String()) As String
 
         For i As Integer = 0 To args.Length - 2
