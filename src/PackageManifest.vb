@@ -28,12 +28,12 @@ Public NotInheritable Class PackageManifest
     <JsonPropertyName("process_names")>
     Public Property ProcessNames As String()
 
-    Public Function ResolveInstallPath(ByVal ProgramName As String) As String
+    Public Function ResolveInstallPath(ByVal baseDirectory As String) As String
 
         If Not String.IsNullOrWhiteSpace(Me.InstallDir) Then
             Return Path.GetFullPath(Environment.ExpandEnvironmentVariables(Me.InstallDir))
         End If
-        Return Path.GetFullPath(Path.Combine(ProgramName, Me.Name))
+        Return Path.GetFullPath(Path.Combine(baseDirectory, Me.Name))
 
     End Function
 
