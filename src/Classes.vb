@@ -325,23 +325,23 @@ End Class
 ''' </summary>
 Public Structure LookupKey
     Implements IEquatable(Of LookupKey)
-    Private _scope As UpdatePhase
+    Private _phase As UpdatePhase
     Private _name As String
     Private _version As Integer?
     Private _offset As Long?
     Private _size As Long?
-    Public Sub New(ByVal scope As UpdatePhase, ByVal name As String, Optional ByVal version As Integer? = Nothing, Optional ByVal offset As Long? = Nothing, Optional ByVal size As Long? = Nothing)
-        _scope = scope
+    Public Sub New(ByVal phase As UpdatePhase, ByVal name As String, Optional ByVal version As Integer? = Nothing, Optional ByVal offset As Long? = Nothing, Optional ByVal size As Long? = Nothing)
+        _phase = phase
         _name = name
         _version = version
         _offset = offset
         _size = size
     End Sub
-    Public Function Scope() As UpdatePhase
-        Return _scope
+    Public Function Phase() As UpdatePhase
+        Return _phase
     End Function
-    Public Sub SetScope(ByVal value As UpdatePhase)
-        _scope = value
+    Public Sub SetPhase(ByVal value As UpdatePhase)
+        _phase = value
     End Sub
     Public Function Name() As String
         Return _name
@@ -379,7 +379,7 @@ Public Structure LookupKey
     End Function
     Private Function PrintMembers(ByVal builder As StringBuilder) As Boolean
         builder.Append(ResourceStrings.GetString(1790377974))
-        builder.Append(Scope().ToString())
+        builder.Append(Phase().ToString())
         builder.Append(ResourceStrings.GetString(1790377977))
         builder.Append(Name())
         builder.Append(ResourceStrings.GetString(1790377876))
@@ -406,7 +406,7 @@ Public Structure LookupKey
     ''' entry.
     ''' </summary>
     Public Overrides Function GetHashCode() As Integer
-        Dim hash As Integer = EqualityComparer(Of UpdatePhase).Default.GetHashCode(_scope)
+        Dim hash As Integer = EqualityComparer(Of UpdatePhase).Default.GetHashCode(_phase)
         hash = CombineHash(hash, EqualityComparer(Of String).Default.GetHashCode(_name))
         hash = CombineHash(hash, EqualityComparer(Of Integer?).Default.GetHashCode(_version))
         hash = CombineHash(hash, EqualityComparer(Of Long?).Default.GetHashCode(_offset))
@@ -437,7 +437,7 @@ Public Structure LookupKey
     ''' values, count as equal. An empty value never equals one that has a value.
     ''' </summary>
     Public Overloads Function Equals(ByVal other As LookupKey) As Boolean Implements IEquatable(Of LookupKey).Equals
-        If Not EqualityComparer(Of UpdatePhase).Default.Equals(_scope, other._scope) Then
+        If Not EqualityComparer(Of UpdatePhase).Default.Equals(_phase, other._phase) Then
             Return False
         End If
         If Not EqualityComparer(Of String).Default.Equals(_name, other._name) Then
@@ -452,7 +452,7 @@ Public Structure LookupKey
     ''' The out parameters follow the constructor order: phase, name, version, offset, size.
     ''' </summary>
     Public Sub Deconstruct(ByRef phase As UpdatePhase, ByRef keyName As String, ByRef keyVersion As Integer?, ByRef keyOffset As Long?, ByRef keySize As Long?)
-        phase = Me.Scope()
+        phase = Me.Phase()
         keyName = Me.Name()
         keyVersion = Me.Version()
         keyOffset = Me.Offset()

@@ -382,7 +382,7 @@ Public NotInheritable Class UpdaterForm
 
         ' A line is logged when the phase changes, or within one phase at a boundary: no percent,
         ' 0 or 100. Intermediate percentages only move the bar, which keeps the log short.
-        Dim phaseChanged As Boolean = progress.Scope() <> _lastPhase
+        Dim phaseChanged As Boolean = progress.Phase() <> _lastPhase
         Dim atBoundary As Boolean = Not phaseChanged
         If atBoundary Then
             percent = progress.Version()
@@ -397,7 +397,7 @@ Public NotInheritable Class UpdaterForm
         If phaseChanged AndAlso Not String.Equals(progress.Name(), _lastStatus, StringComparison.Ordinal) Then
             AppendLog(progress.Name())
             _lastStatus = progress.Name()
-            _lastPhase = progress.Scope()
+            _lastPhase = progress.Phase()
         End If
     End Sub
 End Class
