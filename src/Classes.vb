@@ -326,16 +326,16 @@ End Class
 Public Structure LookupKey
     Implements IEquatable(Of LookupKey)
     Private _phase As UpdatePhase
-    Private _name As String
-    Private _version As Integer?
-    Private _offset As Long?
-    Private _size As Long?
-    Public Sub New(ByVal phase As UpdatePhase, ByVal name As String, Optional ByVal version As Integer? = Nothing, Optional ByVal offset As Long? = Nothing, Optional ByVal size As Long? = Nothing)
+    Private _message As String
+    Private _percent As Integer?
+    Private _bytesRead As Long?
+    Private _totalBytes As Long?
+    Public Sub New(ByVal phase As UpdatePhase, ByVal message As String, Optional ByVal percent As Integer? = Nothing, Optional ByVal bytesRead As Long? = Nothing, Optional ByVal totalBytes As Long? = Nothing)
         _phase = phase
-        _name = name
-        _version = version
-        _offset = offset
-        _size = size
+        _message = message
+        _percent = percent
+        _bytesRead = bytesRead
+        _totalBytes = totalBytes
     End Sub
     Public Function Phase() As UpdatePhase
         Return _phase
@@ -343,29 +343,29 @@ Public Structure LookupKey
     Public Sub SetPhase(ByVal value As UpdatePhase)
         _phase = value
     End Sub
-    Public Function Name() As String
-        Return _name
+    Public Function Message() As String
+        Return _message
     End Function
-    Public Sub SetName(ByVal value As String)
-        _name = value
+    Public Sub SetMessage(ByVal value As String)
+        _message = value
     End Sub
-    Public Function Version() As Integer?
-        Return _version
+    Public Function Percent() As Integer?
+        Return _percent
     End Function
-    Public Sub SetVersion(ByVal value As Integer?)
-        _version = value
+    Public Sub SetPercent(ByVal value As Integer?)
+        _percent = value
     End Sub
-    Public Function Offset() As Long?
-        Return _offset
+    Public Function BytesRead() As Long?
+        Return _bytesRead
     End Function
-    Public Sub SetOffset(ByVal value As Long?)
-        _offset = value
+    Public Sub SetBytesRead(ByVal value As Long?)
+        _bytesRead = value
     End Sub
-    Public Function Size() As Long?
-        Return _size
+    Public Function TotalBytes() As Long?
+        Return _totalBytes
     End Function
-    Public Sub SetSize(ByVal value As Long?)
-        _size = value
+    Public Sub SetTotalBytes(ByVal value As Long?)
+        _totalBytes = value
     End Sub
     Public Overrides Function ToString() As String
         Dim builder As New StringBuilder(ResourceStrings.GetString(1790377949))
@@ -381,14 +381,14 @@ Public Structure LookupKey
         builder.Append(ResourceStrings.GetString(1790377974))
         builder.Append(Phase().ToString())
         builder.Append(ResourceStrings.GetString(1790377977))
-        builder.Append(Name())
+        builder.Append(Message())
         builder.Append(ResourceStrings.GetString(1790377876))
         ' An empty nullable prints as an empty string, not as a word.
-        builder.Append(Version().ToString())
+        builder.Append(Percent().ToString())
         builder.Append(ResourceStrings.GetString(1790377859))
-        builder.Append(Offset().ToString())
+        builder.Append(BytesRead().ToString())
         builder.Append(ResourceStrings.GetString(1790377894))
-        builder.Append(Size().ToString())
+        builder.Append(TotalBytes().ToString())
         Return True
     End Function
     ''' <summary>
@@ -407,10 +407,10 @@ Public Structure LookupKey
     ''' </summary>
     Public Overrides Function GetHashCode() As Integer
         Dim hash As Integer = EqualityComparer(Of UpdatePhase).Default.GetHashCode(_phase)
-        hash = CombineHash(hash, EqualityComparer(Of String).Default.GetHashCode(_name))
-        hash = CombineHash(hash, EqualityComparer(Of Integer?).Default.GetHashCode(_version))
-        hash = CombineHash(hash, EqualityComparer(Of Long?).Default.GetHashCode(_offset))
-        hash = CombineHash(hash, EqualityComparer(Of Long?).Default.GetHashCode(_size))
+        hash = CombineHash(hash, EqualityComparer(Of String).Default.GetHashCode(_message))
+        hash = CombineHash(hash, EqualityComparer(Of Integer?).Default.GetHashCode(_percent))
+        hash = CombineHash(hash, EqualityComparer(Of Long?).Default.GetHashCode(_bytesRead))
+        hash = CombineHash(hash, EqualityComparer(Of Long?).Default.GetHashCode(_totalBytes))
         Return hash
     End Function
     Private Shared Function CombineHash(ByVal hash As Integer, ByVal value As Integer) As Integer
@@ -433,30 +433,31 @@ Public Structure LookupKey
         Return Equals(DirectCast(obj, LookupKey))
     End Function
     ''' <summary>
-    ''' A key matches only when all five fields match. Two Nothing names, or two empty nullable
+    ''' A key matches only when all five fields match. Two Nothing messages, or two empty nullable
     ''' values, count as equal. An empty value never equals one that has a value.
     ''' </summary>
     Public Overloads Function Equals(ByVal other As LookupKey) As Boolean Implements IEquatable(Of LookupKey).Equals
         If Not EqualityComparer(Of UpdatePhase).Default.Equals(_phase, other._phase) Then
             Return False
         End If
-        If Not EqualityComparer(Of String).Default.Equals(_name, other._name) Then
+        If Not EqualityComparer(Of String).Default.Equals(_message, other._message) Then
             Return False
         End If
-        If EqualityComparer(Of Integer?).Default.Equals(_version, other._version) AndAlso EqualityComparer(Of Long?).Default.Equals(_offset, other._offset) Then
-            Return EqualityComparer(Of Long?).Default.Equals(_size, other._size)
+        If EqualityComparer(Of Integer?).Default.Equals(_percent, other._percent) AndAlso EqualityComparer(Of Long?).Default.Equals(_bytesRead, other._bytesRead) Then
+            Return EqualityComparer(Of Long?).Default.Equals(_totalBytes, other._totalBytes)
         End If
         Return False
     End Function
     ''' <summary>
-    ''' The out parameters follow the constructor order: phase, name, version, offset, size.
+    ''' The out parameters follow the constructor order: phase, message, percent, bytes read,
+    ''' total bytes.
     ''' </summary>
-    Public Sub Deconstruct(ByRef phase As UpdatePhase, ByRef keyName As String, ByRef keyVersion As Integer?, ByRef keyOffset As Long?, ByRef keySize As Long?)
+    Public Sub Deconstruct(ByRef phase As UpdatePhase, ByRef keyMessage As String, ByRef keyPercent As Integer?, ByRef keyBytesRead As Long?, ByRef keyTotalBytes As Long?)
         phase = Me.Phase()
-        keyName = Me.Name()
-        keyVersion = Me.Version()
-        keyOffset = Me.Offset()
-        keySize = Me.Size()
+        keyMessage = Me.Message()
+        keyPercent = Me.Percent()
+        keyBytesRead = Me.BytesRead()
+        keyTotalBytes = Me.TotalBytes()
     End Sub
 End Structure
 

@@ -370,14 +370,14 @@ Public NotInheritable Class UpdaterForm
     End Sub
 
     Private Sub OnProgress(ByVal progress As LookupKey)
-        If Not String.IsNullOrWhiteSpace(progress.Name()) Then
-            StatusLabel.Text = progress.Name()
+        If Not String.IsNullOrWhiteSpace(progress.Message()) Then
+            StatusLabel.Text = progress.Message()
         End If
 
-        Dim percent As Integer? = progress.Version()
+        Dim percent As Integer? = progress.Percent()
         ' Percent values outside 0 to 100 are ignored rather than passed to the bar.
         If percent.HasValue AndAlso percent.Value >= 0 AndAlso percent.Value <= 100 Then
-            DownloadProgressBar.Value = progress.Version().Value
+            DownloadProgressBar.Value = progress.Percent().Value
         End If
 
         ' A line is logged when the phase changes, or within one phase at a boundary: no percent,
@@ -385,7 +385,7 @@ Public NotInheritable Class UpdaterForm
         Dim phaseChanged As Boolean = progress.Phase() <> _lastPhase
         Dim atBoundary As Boolean = Not phaseChanged
         If atBoundary Then
-            percent = progress.Version()
+            percent = progress.Percent()
             atBoundary = Not percent.HasValue OrElse percent.Value = 0 OrElse percent.Value = 100
         End If
         If atBoundary Then
@@ -394,9 +394,9 @@ Public NotInheritable Class UpdaterForm
 
         ' The same text is never logged twice in a row. _lastPhase advances only when a line is
         ' logged.
-        If phaseChanged AndAlso Not String.Equals(progress.Name(), _lastStatus, StringComparison.Ordinal) Then
-            AppendLog(progress.Name())
-            _lastStatus = progress.Name()
+        If phaseChanged AndAlso Not String.Equals(progress.Message(), _lastStatus, StringComparison.Ordinal) Then
+            AppendLog(progress.Message())
+            _lastStatus = progress.Message()
             _lastPhase = progress.Phase()
         End If
     End Sub
