@@ -170,10 +170,7 @@ Public NotInheritable Class UpdaterForm
         CloseButton.Enabled = False
 
         Try
-            Dim manifestTask = ResourceJsonLoader.LoadAsync(_manifestSource, CancellationToken.None)
-            Dim manifest = Await manifestTask
-
-            _manifest = manifest
+            _manifest = Await ResourceJsonLoader.LoadAsync(_manifestSource, CancellationToken.None)
             _installPath = _manifest.ResolveInstallPath(AppContext.BaseDirectory)
             Text = _manifest.Title
             HeaderLabel.Text = _manifest.Title
