@@ -92,7 +92,7 @@ Public NotInheritable Class UpdateInstaller
         End Using
     End Function
 
-    Public Sub LaunchInstaller(info As PackageManifest, installDir As String)
+    Public Sub LaunchInstalledProgram(info As PackageManifest, installDir As String)
         Dim launchPath As String = GetLaunchPath(info, installDir)
         If Not File.Exists(launchPath) Then
             Dim found As String = FindExecutable(installDir, info.ResolveLaunchTarget(), info.Name)

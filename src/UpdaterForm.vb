@@ -212,7 +212,7 @@ Public NotInheritable Class UpdaterForm
         End If
 
         Try
-            _installer.LaunchInstaller(_manifest, _installPath)
+            _installer.LaunchInstalledProgram(_manifest, _installPath)
             AppendLog(ResourceStrings.GetString(1790375468))
             ' The form stays open two seconds after starting the target, then closes. A launch
             ' failure leaves it open with the error logged.
