@@ -16,17 +16,17 @@ Public NotInheritable Class UpdateInstaller
 
     Private Shared ReadOnly JsonOptions As New JsonSerializerOptions() With {.WriteIndented = True, .PropertyNameCaseInsensitive = True}
 
-    Public Shared Function GetManifestPath(installDir As String) As String
+    Public Shared Function GetInstallRecordPath(installDir As String) As String
         Return Path.Combine(installDir, ResourceStrings.GetString(1790377173))
     End Function
 
-    Public Async Function LoadManifestAsync(installDir As String, cancellationToken As CancellationToken) As Task(Of ArtifactInfo)
+    Public Async Function LoadInstallRecordAsync(installDir As String, cancellationToken As CancellationToken) As Task(Of ArtifactInfo)
         Try
-            Dim manifestPath As String = GetManifestPath(installDir)
-            If Not File.Exists(manifestPath) Then
+            Dim recordPath As String = GetInstallRecordPath(installDir)
+            If Not File.Exists(recordPath) Then
                 Return New ArtifactInfo()
             End If
-            Dim json As String = Await File.ReadAllTextAsync(manifestPath, cancellationToken).ConfigureAwait(False)
+            Dim json As String = Await File.ReadAllTextAsync(recordPath, cancellationToken).ConfigureAwait(False)
             Return If(JsonSerializer.Deserialize(Of ArtifactInfo)(json, JsonOptions), New ArtifactInfo())
         Catch
             Return New ArtifactInfo()
@@ -56,7 +56,7 @@ Public NotInheritable Class UpdateInstaller
             .InstalledAtUtc = DateTimeOffset.UtcNow,
             .LastError = Nothing
         }
-        Await File.WriteAllTextAsync(GetManifestPath(installDir), JsonSerializer.Serialize(artifact, JsonOptions), cancellationToken).ConfigureAwait(False)
+        Await File.WriteAllTextAsync(GetInstallRecordPath(installDir), JsonSerializer.Serialize(artifact, JsonOptions), cancellationToken).ConfigureAwait(False)
 
         progress?.Report(New LookupKey(UpdatePhase.Completed, ResourceStrings.GetString(1790377292), 100, Nothing, Nothing))
     End Function

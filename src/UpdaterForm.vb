@@ -127,7 +127,7 @@ Public NotInheritable Class UpdaterForm
 
         ' This makes sure the install folder exists before the local record is read from it.
         Directory.CreateDirectory(_installPath)
-        Dim artifact As ArtifactInfo = Await _installer.LoadManifestAsync(_installPath, CancellationToken.None)
+        Dim artifact As ArtifactInfo = Await _installer.LoadInstallRecordAsync(_installPath, CancellationToken.None)
         Dim targetPath As String = Path.Combine(_installPath, _manifest.ResolveLaunchTarget())
         Dim installed As Boolean = File.Exists(targetPath)
         Dim updateAvailable As Boolean
@@ -175,13 +175,13 @@ Public NotInheritable Class UpdaterForm
             Text = _manifest.Title
             HeaderLabel.Text = _manifest.Title
 
-            Dim manifestPath As String = UpdateInstaller.GetManifestPath(_installPath)
+            Dim recordPath As String = UpdateInstaller.GetInstallRecordPath(_installPath)
             Dim targetPath As String = Path.Combine(_installPath, _manifest.ResolveLaunchTarget())
-            Dim hasManifest = File.Exists(manifestPath)
+            Dim hasRecord = File.Exists(recordPath)
 
-            ' A launch target without the local manifest file is left alone. No update check is
+            ' A launch target without the install record is left alone. No update check is
             ' made and launching stays disabled.
-            If File.Exists(targetPath) AndAlso Not hasManifest Then
+            If File.Exists(targetPath) AndAlso Not hasRecord Then
                 StatusLabel.Text = ResourceStrings.GetString(1790375640)
                 AppendLog(ResourceStrings.GetString(1790375678) & Path.GetFileName(_installPath) & ResourceStrings.GetString(1790375608))
                 AppendLog(ResourceStrings.GetString(1790375584))

@@ -20,11 +20,11 @@ Public Class UpdateInstallerTests
 
     <Fact>
     Public Async Function InstallRecordIsReadBack() As Task
-        File.WriteAllText(UpdateInstaller.GetManifestPath(_installDir),
+        File.WriteAllText(UpdateInstaller.GetInstallRecordPath(_installDir),
             "{""artifact_url"": ""http://127.0.0.1/pkg.zip"", ""artifact_etag"": ""\""v2\"""", " &
             """installed_at_utc"": ""2026-12-16T10:00:00+00:00"", ""last_error"": ""disk full""}")
 
-        Dim record As ArtifactInfo = Await _installer.LoadManifestAsync(_installDir, CancellationToken.None)
+        Dim record As ArtifactInfo = Await _installer.LoadInstallRecordAsync(_installDir, CancellationToken.None)
 
         Assert.Equal("http://127.0.0.1/pkg.zip", record.ArtifactUrl)
         Assert.Equal("""v2""", record.ArtifactEtag)
@@ -34,9 +34,9 @@ Public Class UpdateInstallerTests
 
     <Fact>
     Public Async Function MissingOrDamagedRecordGivesAnEmptyOne() As Task
-        Dim missing As ArtifactInfo = Await _installer.LoadManifestAsync(_installDir, CancellationToken.None)
-        File.WriteAllText(UpdateInstaller.GetManifestPath(_installDir), "{""artifact_url"": ")
-        Dim damaged As ArtifactInfo = Await _installer.LoadManifestAsync(_installDir, CancellationToken.None)
+        Dim missing As ArtifactInfo = Await _installer.LoadInstallRecordAsync(_installDir, CancellationToken.None)
+        File.WriteAllText(UpdateInstaller.GetInstallRecordPath(_installDir), "{""artifact_url"": ")
+        Dim damaged As ArtifactInfo = Await _installer.LoadInstallRecordAsync(_installDir, CancellationToken.None)
 
         For Each record As ArtifactInfo In {missing, damaged}
             Assert.Null(record.ArtifactUrl)
