@@ -14,13 +14,13 @@ Public Module ResourceJsonLoader
         .AllowTrailingCommas = True
     }
 
-    Public Async Function LoadAsync(path As String, token As CancellationToken) As Task(Of PackageManifest)
+    Public Async Function LoadAsync(resourceName As String, token As CancellationToken) As Task(Of PackageManifest)
         Dim executingAssembly As Assembly = Assembly.GetExecutingAssembly()
-        ' The path is the full manifest resource name; Nothing is returned when no resource has
-        ' that name.
-        Dim stream As Stream = executingAssembly.GetManifestResourceStream(path)
+        ' resourceName is the full manifest resource name; Nothing is returned when no resource
+        ' has that name.
+        Dim stream As Stream = executingAssembly.GetManifestResourceStream(resourceName)
         If stream Is Nothing Then
-            Throw New FileNotFoundException(ResourceStrings.GetString(1790375864) & path & ResourceStrings.GetString(1790375848))
+            Throw New FileNotFoundException(ResourceStrings.GetString(1790375864) & resourceName & ResourceStrings.GetString(1790375848))
         End If
 
         Using stream
@@ -34,7 +34,7 @@ Public Module ResourceJsonLoader
                 ' here.
                 Dim manifest As PackageManifest = JsonSerializer.Deserialize(Of PackageManifest)(json, JsonOptions)
                 If manifest Is Nothing Then
-                    Throw New InvalidDataException(path & ResourceStrings.GetString(1790375754))
+                    Throw New InvalidDataException(resourceName & ResourceStrings.GetString(1790375754))
                 End If
 
                 ' Name and Title become empty when absent, while TargetName and EntryExe stay
@@ -45,7 +45,7 @@ Public Module ResourceJsonLoader
                 manifest.EntryExe = manifest.EntryExe?.Trim()
 
                 If String.IsNullOrWhiteSpace(manifest.Name) Then
-                    Throw New InvalidDataException(path & ResourceStrings.GetString(1790375781))
+                    Throw New InvalidDataException(resourceName & ResourceStrings.GetString(1790375781))
                 End If
 
                 If String.IsNullOrWhiteSpace(manifest.Title) Then
@@ -55,7 +55,7 @@ Public Module ResourceJsonLoader
 
                 ' DownloadUrl is required and must be absolute; a relative URI is rejected.
                 If manifest.DownloadUrl Is Nothing OrElse Not manifest.DownloadUrl.IsAbsoluteUri Then
-                    Throw New InvalidDataException(path & ResourceStrings.GetString(1790375688))
+                    Throw New InvalidDataException(resourceName & ResourceStrings.GetString(1790375688))
                 End If
 
                 Return manifest
