@@ -14,14 +14,13 @@ Friend MustInherit Class TextLabelControl
 
 
 
-#Region "Panint override events"
+#Region "Paint override events"
     Protected NotOverridable Overrides Sub OnPaint(e As PaintEventArgs)
 
         Dim flags As TextFormatFlags = GetTextFormattingFlags()
-        Dim bounds As Rectangle = GetAlignBounces(e.Graphics, flags)
-        Dim TestEvents As New TextPaintEventArgs(e.Graphics, flags, bounds)
+        Dim bounds As Rectangle = GetAlignedBounds(e.Graphics, flags)
 
-        PaintText(TestEvents)
+        PaintText(New TextPaintEventArgs(e.Graphics, flags, bounds))
     End Sub
 
     Private Function GetTextFormattingFlags() As TextFormatFlags
@@ -39,7 +38,7 @@ Friend MustInherit Class TextLabelControl
         Return flags
     End Function
 
-    Private Function GetAlignBounces(g As Graphics, flags As TextFormatFlags) As Rectangle
+    Private Function GetAlignedBounds(g As Graphics, flags As TextFormatFlags) As Rectangle
         Dim rect As Rectangle = ClientRectangle
         Dim preferred As Size = TextRenderer.MeasureText(g, Text, Font, rect.Size, flags)
 
