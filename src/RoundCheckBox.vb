@@ -25,7 +25,7 @@ Friend NotInheritable Class RoundCheckBox
         ' Content goes on after the fill and before the outline, so the outline is drawn on top of
         ' the image, glyph and text.
         If Enabled Then
-            DrawCollection(e)
+            DrawEnabledState(e)
         Else
             DrawDisabledState(e)
         End If
@@ -50,7 +50,7 @@ Friend NotInheritable Class RoundCheckBox
         borderPath.Dispose()
     End Sub
 
-    Private Sub DrawCollection(ByVal e As TextRenderArgs)
+    Private Sub DrawEnabledState(ByVal e As TextRenderArgs)
         If Image IsNot Nothing Then
             e.GetGraphics().DrawImage(Image, e.GetTextBounds())
         End If
