@@ -13,8 +13,8 @@ Friend NotInheritable Class FlatToolStripRenderer
     End Sub
 
     Public Overrides Sub PaintSeparator(ByVal e As System.Windows.Forms.ToolStripSeparatorRenderEventArgs)
-        Dim rtangle = e.Item.ContentRectangle
-        e.Graphics.DrawLine(PenPalette.GetPen17(), rtangle.X, rtangle.Y, rtangle.Right, rtangle.Y)
+        Dim contentRect = e.Item.ContentRectangle
+        e.Graphics.DrawLine(PenPalette.GetPen17(), contentRect.X, contentRect.Y, contentRect.Right, contentRect.Y)
     End Sub
 
     Public Overrides Sub PaintArrow(ByVal e As System.Windows.Forms.ToolStripArrowRenderEventArgs)
