@@ -465,40 +465,40 @@ End Structure
 Friend NotInheritable Class ButtonPaintEventArgs
     Inherits EventArgs
     Private _graphics As Graphics
-    Private _owner As ItemState
-    Private _indices As Integer()
-    Private _contentBounds As Rectangle
-    Private _borderBounds As Rectangle
-    Private _textBounds As Rectangle
-    Public Sub New(ByVal target As Graphics, ByVal owner As ItemState, ByVal indices As Integer(), ByVal contentBounds As Rectangle, ByVal borderBounds As Rectangle, ByVal textBounds As Rectangle)
+    Private _state As ItemState
+    Private _tickPositions As Integer()
+    Private _channelBounds As Rectangle
+    Private _thumbBounds As Rectangle
+    Private _selectedBounds As Rectangle
+    Public Sub New(ByVal target As Graphics, ByVal state As ItemState, ByVal tickPositions As Integer(), ByVal channelBounds As Rectangle, ByVal thumbBounds As Rectangle, ByVal selectedBounds As Rectangle)
         _graphics = target
-        _owner = owner
-        _indices = indices
-        _contentBounds = contentBounds
-        _borderBounds = borderBounds
-        _textBounds = textBounds
+        _state = state
+        _tickPositions = tickPositions
+        _channelBounds = channelBounds
+        _thumbBounds = thumbBounds
+        _selectedBounds = selectedBounds
     End Sub
     Public Function Graphics() As Graphics
         Return _graphics
     End Function
-    Public Function Owner() As ItemState
-        Return _owner
+    Public Function State() As ItemState
+        Return _state
     End Function
     ''' <summary>
     ''' This returns the stored array itself, not a copy, so changes made through it are seen by
     ''' every holder.
     ''' </summary>
-    Public Function Indices() As Integer()
-        Return _indices
+    Public Function TickPositions() As Integer()
+        Return _tickPositions
     End Function
-    Public Function ContentBounds() As Rectangle
-        Return _contentBounds
+    Public Function ChannelBounds() As Rectangle
+        Return _channelBounds
     End Function
-    Public Function BorderBounds() As Rectangle
-        Return _borderBounds
+    Public Function ThumbBounds() As Rectangle
+        Return _thumbBounds
     End Function
-    Public Function TextBounds() As Rectangle
-        Return _textBounds
+    Public Function SelectedBounds() As Rectangle
+        Return _selectedBounds
     End Function
 End Class
 

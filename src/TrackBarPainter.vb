@@ -28,13 +28,13 @@ Friend NotInheritable Class TrackBarPainter
 
         Dim TickLength As Rectangle
         ' These rectangles are the bands the tick lines span. For a horizontal TopLeft style with
-        ' BorderBounds.Y = 20, the band runs from y = 10 to y = 17, which ends 3 pixels above the
+        ' ThumbBounds.Y = 20, the band runs from y = 10 to y = 17, which ends 3 pixels above the
         ' thumb.
         Select Case TickStyle
             Case TickStyle.TopLeft
                 ' Calculate tick lengths
                 If (Orientation = Orientation.Horizontal) Then
-                    TickLength = New Rectangle(0, e.BorderBounds.Y - 10, Width, 7)
+                    TickLength = New Rectangle(0, e.ThumbBounds.Y - 10, Width, 7)
                 Else
                     TickLength = New Rectangle(0, 0, 7, Height)
                 End If
@@ -42,20 +42,20 @@ Friend NotInheritable Class TrackBarPainter
             Case TickStyle.BottomRight
                 ' Calculate tick lengths
                 If (Orientation = Orientation.Horizontal) Then
-                    TickLength = New Rectangle(0, e.BorderBounds.Bottom + 2, Width, 7)
+                    TickLength = New Rectangle(0, e.ThumbBounds.Bottom + 2, Width, 7)
                 Else
-                    TickLength = New Rectangle(e.BorderBounds.Right + 2, 0, 7, Height)
+                    TickLength = New Rectangle(e.ThumbBounds.Right + 2, 0, 7, Height)
                 End If
 
-            ' With ticks on both sides, one band covers both sides. For BorderBounds.Y = 20 and
+            ' With ticks on both sides, one band covers both sides. For ThumbBounds.Y = 20 and
             ' Height = 10, it runs from y = 10 to y = 39, which is 9 pixels past the thumb bottom
             ' at 30.
             Case Else ' TickStyle.Both
                 ' Calculate tick lengths
                 If (Orientation = Orientation.Horizontal) Then
-                    TickLength = New Rectangle(0, e.BorderBounds.Y - 10, Width, e.BorderBounds.Height + 19)
+                    TickLength = New Rectangle(0, e.ThumbBounds.Y - 10, Width, e.ThumbBounds.Height + 19)
                 Else
-                    TickLength = New Rectangle(e.BorderBounds.X - 10, 0, e.BorderBounds.Width + 19, Height)
+                    TickLength = New Rectangle(e.ThumbBounds.X - 10, 0, e.ThumbBounds.Width + 19, Height)
                 End If
         End Select
 
@@ -63,30 +63,30 @@ Friend NotInheritable Class TrackBarPainter
 
             ' Tick lines are drawn across the whole band. This clip strip, 2 pixels wider than the
             ' thumb on each side, keeps them out of the channel and thumb area.
-            e.Graphics.ExcludeClip(New Rectangle(0, e.BorderBounds.Y - 2, Width, e.BorderBounds.Height + 4))
+            e.Graphics.ExcludeClip(New Rectangle(0, e.ThumbBounds.Y - 2, Width, e.ThumbBounds.Height + 4))
 
-            For i = 0 To e.Indices().Length - 1
-                direction = e.Indices()(i)
+            For i = 0 To e.TickPositions().Length - 1
+                direction = e.TickPositions()(i)
                 e.Graphics.DrawLine(PenPalette.GetPen09(), direction, TickLength.Y, direction, TickLength.Bottom)
             Next
 
             ' These two lines mark the thumb centre at its first and last positions. For
-            ' ContentBounds.X = 5 and a thumb 11 pixels wide, the first line is at 5 + 11 \ 2 =
+            ' ChannelBounds.X = 5 and a thumb 11 pixels wide, the first line is at 5 + 11 \ 2 =
             ' 10.
-            Dim center1 As Integer = e.ContentBounds.X + e.BorderBounds.Size.Width \ 2
-            Dim center2 As Integer = e.ContentBounds.Right - e.BorderBounds.Size.Width \ 2
+            Dim center1 As Integer = e.ChannelBounds.X + e.ThumbBounds.Size.Width \ 2
+            Dim center2 As Integer = e.ChannelBounds.Right - e.ThumbBounds.Size.Width \ 2
 
             e.Graphics.DrawLine(PenPalette.GetPen08(), center1, TickLength.Y, center1, TickLength.Bottom)
             e.Graphics.DrawLine(PenPalette.GetPen08(), center2, TickLength.Y, center2, TickLength.Bottom)
         Else
-            e.Graphics.ExcludeClip(New Rectangle(e.BorderBounds.X - 2, 0, e.BorderBounds.Width + 4, Height))
-            For i = 0 To e.Indices().Length - 1
-                directionInDegrees = e.Indices()(i)
+            e.Graphics.ExcludeClip(New Rectangle(e.ThumbBounds.X - 2, 0, e.ThumbBounds.Width + 4, Height))
+            For i = 0 To e.TickPositions().Length - 1
+                directionInDegrees = e.TickPositions()(i)
                 e.Graphics.DrawLine(PenPalette.GetPen09(), TickLength.X, directionInDegrees, TickLength.Right, directionInDegrees)
             Next
 
-            Dim topTickMiddle As Integer = e.ContentBounds.Y + e.BorderBounds.Size.Height \ 2
-            Dim bottomTickMiddle As Integer = e.ContentBounds.Bottom - e.BorderBounds.Size.Height \ 2
+            Dim topTickMiddle As Integer = e.ChannelBounds.Y + e.ThumbBounds.Size.Height \ 2
+            Dim bottomTickMiddle As Integer = e.ChannelBounds.Bottom - e.ThumbBounds.Size.Height \ 2
 
             e.Graphics.DrawLine(PenPalette.GetPen09(), TickLength.X, topTickMiddle, TickLength.Right, topTickMiddle)
             e.Graphics.DrawLine(PenPalette.GetPen09(), TickLength.X, bottomTickMiddle, TickLength.Right, bottomTickMiddle)
@@ -100,13 +100,13 @@ Friend NotInheritable Class TrackBarPainter
     Private Sub DrawChannel(ByVal e As ButtonPaintEventArgs)
         ' must paint the thumb-free space with non-transparent color,
         ' otherwise it would be not smooth when being moved
-        e.Graphics.FillRectangle(BrushPalette.GetBrush15(), e.ContentBounds)
+        e.Graphics.FillRectangle(BrushPalette.GetBrush15(), e.ChannelBounds)
 
         If Me.Enabled Then
             ' Paint channel using gradient
-            GradientPainter.FillGradientRectangle(e.Graphics, e.TextBounds, ThemeColors.DeepBlue, ThemeColors.BrightBlue, 0.0F)
+            GradientPainter.FillGradientRectangle(e.Graphics, e.SelectedBounds, ThemeColors.DeepBlue, ThemeColors.BrightBlue, 0.0F)
         Else
-            e.Graphics.FillRectangle(BrushPalette.GetBrush09(), e.TextBounds)
+            e.Graphics.FillRectangle(BrushPalette.GetBrush09(), e.SelectedBounds)
         End If
     End Sub
 
@@ -114,7 +114,7 @@ Friend NotInheritable Class TrackBarPainter
     Private Sub DrawThumb(ByVal e As ButtonPaintEventArgs)
         ' The outline pen draws on the right and bottom edges, so the rectangle shrinks by 1 to
         ' keep it inside the bounds. An 11x21 thumb gives a 10x20 path.
-        Dim thumbRectangle As Rectangle = e.BorderBounds
+        Dim thumbRectangle As Rectangle = e.ThumbBounds
 
         thumbRectangle.Width -= 1
         thumbRectangle.Height -= 1
@@ -125,7 +125,7 @@ Friend NotInheritable Class TrackBarPainter
         ' The gradient spans the whole client area, but the thumb-path clip limits painting to the
         ' thumb. The colour at any point depends on where the thumb sits.
         If Enabled Then
-            Select Case e.Owner
+            Select Case e.State
                 Case ItemState.Hot
                     GradientPainter.FillGradientRectangle(e.Graphics, ClientRectangle, ThemeColors.BrightBlue, ThemeColors.BlueAccent, 90.0F)
 
