@@ -146,15 +146,14 @@ Friend MustInherit Class FlatLabelBase
         Dim rect As Rectangle = GetClientArea()
         ' This stays Rectangle.Empty when there is no Image. DrawContent must treat an empty
         ' rectangle as "no image".
-        Dim empty As Rectangle = Rectangle.Empty
+        Dim imageRect As Rectangle = Rectangle.Empty
         ' Flags are mapped from the size inside the padding. With size 100x20 and padding 4 on
         ' every side, that is 92x12.
         Dim flags As TextFormatFlags = _binder.MapTextFlags(Size - Padding.Size)
         If Not Image Is Nothing Then
-            empty = _binder.MapImageLayout(Image, rect, _binder.MapAlignment(ImageAlign))
+            imageRect = _binder.MapImageLayout(Image, rect, _binder.MapAlignment(ImageAlign))
         End If
-        Dim pEvent As New TextRenderArgs(e.Graphics, ItemState.Normal, ClientRectangle, empty, rect, flags)
-        DrawContent(pEvent)
+        DrawContent(New TextRenderArgs(e.Graphics, ItemState.Normal, ClientRectangle, imageRect, rect, flags))
     End Sub
     Private Function GetClientArea() As Rectangle
         ' Nothing is clamped here, so padding wider than the control gives a negative width.
@@ -216,9 +215,8 @@ Friend MustInherit Class FlatGroupBoxBase
     Protected NotOverridable Overrides Sub OnPaint(ByVal e As PaintEventArgs)
         Dim flags As TextFormatFlags = GetTextFormatFlags()
         Dim textRect As Rectangle = MeasureTextBounds(e.Graphics, flags)
-        Dim contentRect As Rectangle = GetHeaderBounds()
-        Dim pEvent As New GroupBoxPaintEventArgs(e.Graphics, flags, textRect, contentRect)
-        DrawContent(pEvent)
+        Dim headerRect As Rectangle = GetHeaderBounds()
+        DrawContent(New GroupBoxPaintEventArgs(e.Graphics, flags, textRect, headerRect))
     End Sub
     Private Function GetTextFormatFlags() As TextFormatFlags
         Dim flags As TextFormatFlags = TextFormatFlags.WordBreak Or TextFormatFlags.TextBoxControl Or TextFormatFlags.PreserveGraphicsClipping Or TextFormatFlags.PreserveGraphicsTranslateTransform
@@ -260,9 +258,9 @@ Friend NotInheritable Class FlatButton
         e.GetGraphics().Clear(BackColor)
         ' The path uses Width-1 and Height-1 so the right and bottom border strokes land inside
         ' the control.
-        Dim graphic As GraphicsPath = RoundedPathFactory.CreateRoundedPath(CType(New Rectangle(0, 0, Width - 1, Height - 1), RectangleF), 1.0F, CornerFlags.All)
+        Dim borderPath As GraphicsPath = RoundedPathFactory.CreateRoundedPath(CType(New Rectangle(0, 0, Width - 1, Height - 1), RectangleF), 1.0F, CornerFlags.All)
         ' The clip keeps the fills inside the rounded shape.
-        e.GetGraphics().SetClip(graphic)
+        e.GetGraphics().SetClip(borderPath)
         If Enabled Then
             DrawEnabled(e)
         Else
@@ -273,39 +271,37 @@ Friend NotInheritable Class FlatButton
         ' Antialiasing is set only after the fills, so it affects just the border path.
         e.GetGraphics().SmoothingMode = SmoothingMode.AntiAlias
         If Focused Then
-            e.GetGraphics().DrawPath(PenPalette.GetPen09(), graphic)
+            e.GetGraphics().DrawPath(PenPalette.GetPen09(), borderPath)
         Else
-            e.GetGraphics().DrawPath(PenPalette.GetPen11(), graphic)
+            e.GetGraphics().DrawPath(PenPalette.GetPen11(), borderPath)
         End If
-        graphic.Dispose()
+        borderPath.Dispose()
     End Sub
     Private Sub DrawEnabled(ByVal e As DrawTextArgs)
         e.GetGraphics().Clear(ThemeColors.DeepNight())
-        Dim vpath As Rectangle = e.GetBounds()
+        Dim arrowRect As Rectangle = e.GetBounds()
         ' Inflate insets every side by 3. Resetting X then keeps the left edge, leaving a 3-pixel
         ' inset top and bottom and 6 pixels on the right. Bounds 0,0,100,20 become 0,3,94,14.
-        vpath.Inflate(-3, -3)
-        Dim ccontent As Rectangle = e.GetBounds()
-        vpath.X = ccontent.X
+        arrowRect.Inflate(-3, -3)
+        arrowRect.X = e.GetBounds().X
         Dim textRect As Rectangle = e.GetClipBounds()
         ' The text gets 5 pixels of inset on each side.
         textRect.X += 5
         textRect.Width -= 10
-        IconPainter.DrawThinArrow(e.GetGraphics(), vpath, ArrowDirection.Down, ForeColor)
+        IconPainter.DrawThinArrow(e.GetGraphics(), arrowRect, ArrowDirection.Down, ForeColor)
         TextRenderer.DrawText(e.GetGraphics(), Text, Font, textRect, ForeColor, e.GetFormatFlags())
     End Sub
     Private Sub DrawDisabled(ByVal e As DrawTextArgs)
         e.GetGraphics().Clear(ThemeColors.NightBlack())
-        Dim vpath As Rectangle = e.GetBounds()
+        Dim arrowRect As Rectangle = e.GetBounds()
         ' This uses the same arrow geometry as the enabled state, so switching Enabled does not
         ' move the arrow.
-        vpath.Inflate(-3, -3)
-        Dim ccontent As Rectangle = e.GetBounds()
-        vpath.X = ccontent.X
+        arrowRect.Inflate(-3, -3)
+        arrowRect.X = e.GetBounds().X
         Dim textRect As Rectangle = e.GetClipBounds()
         textRect.X += 5
         textRect.Width -= 10
-        IconPainter.DrawThinArrow(e.GetGraphics(), vpath, ArrowDirection.Down, ThemeColors.NeutralGray())
+        IconPainter.DrawThinArrow(e.GetGraphics(), arrowRect, ArrowDirection.Down, ThemeColors.NeutralGray())
         TextRenderer.DrawText(e.GetGraphics(), Text, Font, textRect, ThemeColors.NeutralGray(), e.GetFormatFlags())
     End Sub
     Public Overrides Sub Draw(ByVal e As ComboItemDrawArgs)
