@@ -279,12 +279,12 @@ Friend NotInheritable Class FlatButton
     End Sub
     Private Sub DrawEnabled(ByVal e As DrawTextArgs)
         e.GetGraphics().Clear(ThemeColors.DeepNight())
-        Dim arrowRect As Rectangle = e.GetBounds()
+        Dim arrowRect As Rectangle = e.GetButtonBounds()
         ' Inflate insets every side by 3. Resetting X then keeps the left edge, leaving a 3-pixel
         ' inset top and bottom and 6 pixels on the right. Bounds 0,0,100,20 become 0,3,94,14.
         arrowRect.Inflate(-3, -3)
-        arrowRect.X = e.GetBounds().X
-        Dim textRect As Rectangle = e.GetClipBounds()
+        arrowRect.X = e.GetButtonBounds().X
+        Dim textRect As Rectangle = e.GetSelectionBounds()
         ' The text gets 5 pixels of inset on each side.
         textRect.X += 5
         textRect.Width -= 10
@@ -293,12 +293,12 @@ Friend NotInheritable Class FlatButton
     End Sub
     Private Sub DrawDisabled(ByVal e As DrawTextArgs)
         e.GetGraphics().Clear(ThemeColors.NightBlack())
-        Dim arrowRect As Rectangle = e.GetBounds()
+        Dim arrowRect As Rectangle = e.GetButtonBounds()
         ' This uses the same arrow geometry as the enabled state, so switching Enabled does not
         ' move the arrow.
         arrowRect.Inflate(-3, -3)
-        arrowRect.X = e.GetBounds().X
-        Dim textRect As Rectangle = e.GetClipBounds()
+        arrowRect.X = e.GetButtonBounds().X
+        Dim textRect As Rectangle = e.GetSelectionBounds()
         textRect.X += 5
         textRect.Width -= 10
         IconPainter.DrawThinArrow(e.GetGraphics(), arrowRect, ArrowDirection.Down, ThemeColors.NeutralGray())

@@ -8,8 +8,8 @@ Friend NotInheritable Class DrawTextArgs
 
     Private _graphics As Graphics
     Private _state As ItemState
-    Private r As Rectangle
-    Private clipRect As Rectangle
+    Private _buttonBounds As Rectangle
+    Private _selectionBounds As Rectangle
     Private _text As String
     Private flags As TextFormatFlags
 
@@ -17,11 +17,11 @@ Friend NotInheritable Class DrawTextArgs
     ''' Arguments are stored without checks, so a null graphics or text reaches painting code
     ''' unchanged.
     ''' </summary>
-    Public Sub New(g As Graphics, state As ItemState, r As Rectangle, clipRect As Rectangle, text As String, flags As TextFormatFlags)
+    Public Sub New(g As Graphics, state As ItemState, buttonBounds As Rectangle, selectionBounds As Rectangle, text As String, flags As TextFormatFlags)
         _graphics = g
         _state = state
-        Me.r = r
-        Me.clipRect = clipRect
+        _buttonBounds = buttonBounds
+        _selectionBounds = selectionBounds
         _text = text
         Me.flags = flags
     End Sub
@@ -30,19 +30,19 @@ Friend NotInheritable Class DrawTextArgs
         Return _graphics
     End Function
 
-    Public Function GetStyle() As ItemState
+    Public Function GetState() As ItemState
         Return _state
     End Function
 
     ''' <summary>
     ''' Rectangle is a structure, so callers get a copy.
     ''' </summary>
-    Public Function GetBounds() As Rectangle
-        Return r
+    Public Function GetButtonBounds() As Rectangle
+        Return _buttonBounds
     End Function
 
-    Public Function GetClipBounds() As Rectangle
-        Return clipRect
+    Public Function GetSelectionBounds() As Rectangle
+        Return _selectionBounds
     End Function
 
     Public Function GetText() As String
