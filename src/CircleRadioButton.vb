@@ -48,7 +48,7 @@ Friend NotInheritable Class CircleRadioButton
     ''' <param name="e">The graphics event arguments.</param>
     Private Sub DrawEnabledContent(e As TextRenderArgs)
         If Image IsNot Nothing Then
-            e.GetGraphics().DrawImage(Image, e.GetTextBounds())
+            e.GetGraphics().DrawImage(Image, e.GetImageBounds())
         End If
         If Checked Then
             Dim rectangle As Rectangle = e.GetBounds()
@@ -57,8 +57,8 @@ Friend NotInheritable Class CircleRadioButton
             rectangle.Inflate(-3, -3)
             e.GetGraphics().FillEllipse(BrushPalette.GetBrush05(), rectangle)
         End If
-        ' The text is laid out in the clip bounds, while the image uses the text bounds.
-        TextRenderer.DrawText(e.GetGraphics(), Text, Font, e.GetClipBounds(), ForeColor, e.GetFormatFlags())
+        ' The text is laid out in the text bounds, while the image uses the image bounds.
+        TextRenderer.DrawText(e.GetGraphics(), Text, Font, e.GetTextBounds(), ForeColor, e.GetFormatFlags())
     End Sub
 
 #End Region
@@ -71,7 +71,7 @@ Friend NotInheritable Class CircleRadioButton
     ''' <param name="e">The graphics event arguments.</param>
     Private Sub DrawDisabledContent(e As TextRenderArgs)
         If Image IsNot Nothing Then
-            GradientPainter.DrawImage(e.GetGraphics(), Image, e.GetTextBounds())
+            GradientPainter.DrawImage(e.GetGraphics(), Image, e.GetImageBounds())
         End If
         If Checked Then
             Dim rectangle As Rectangle = e.GetBounds()
@@ -79,7 +79,7 @@ Friend NotInheritable Class CircleRadioButton
             e.GetGraphics().FillEllipse(BrushPalette.GetBrush14(), rectangle)
         End If
         ' Disabled text is always NeutralGray, ignoring ForeColor.
-        TextRenderer.DrawText(e.GetGraphics(), Text, Font, e.GetClipBounds(), ThemeColors.NeutralGray(), e.GetFormatFlags())
+        TextRenderer.DrawText(e.GetGraphics(), Text, Font, e.GetTextBounds(), ThemeColors.NeutralGray(), e.GetFormatFlags())
     End Sub
 
 #End Region

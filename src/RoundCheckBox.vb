@@ -52,7 +52,7 @@ Friend NotInheritable Class RoundCheckBox
 
     Private Sub DrawEnabledState(ByVal e As TextRenderArgs)
         If Image IsNot Nothing Then
-            e.GetGraphics().DrawImage(Image, e.GetTextBounds())
+            e.GetGraphics().DrawImage(Image, e.GetImageBounds())
         End If
 
         If CheckState = CheckState.Checked Then
@@ -65,13 +65,13 @@ Friend NotInheritable Class RoundCheckBox
         End If
 
         ' Draw the text
-        TextRenderer.DrawText(e.GetGraphics(), Me.Text, Font, e.GetClipBounds(), ForeColor, e.GetFormatFlags())
+        TextRenderer.DrawText(e.GetGraphics(), Me.Text, Font, e.GetTextBounds(), ForeColor, e.GetFormatFlags())
     End Sub
 
     Private Sub DrawDisabledState(ByVal e As TextRenderArgs)
         If Image IsNot Nothing Then
             ' When disabled, the image goes through GradientPainter instead of being drawn as is.
-            GradientPainter.DrawImage(e.GetGraphics(), Image, e.GetTextBounds())
+            GradientPainter.DrawImage(e.GetGraphics(), Image, e.GetImageBounds())
         End If
 
         If CheckState = CheckState.Checked Then
@@ -83,7 +83,7 @@ Friend NotInheritable Class RoundCheckBox
         End If
 
         ' Draw the text
-        TextRenderer.DrawText(e.GetGraphics(), Me.Text, Font, e.GetClipBounds(), ThemeColors.NeutralGray(), e.GetFormatFlags())
+        TextRenderer.DrawText(e.GetGraphics(), Me.Text, Font, e.GetTextBounds(), ThemeColors.NeutralGray(), e.GetFormatFlags())
     End Sub
 
 #End Region

@@ -14,16 +14,16 @@ Friend NotInheritable Class TextRenderArgs
     Private m_graphics As Graphics
     Private m_state As ItemState
     Private m_bounds As Rectangle
+    Private m_imageBounds As Rectangle
     Private m_textBounds As Rectangle
-    Private m_clipBounds As Rectangle
     Private m_flags As TextFormatFlags
 
-    Public Sub New(ByVal g As Graphics, ByVal state As ItemState, ByVal bounds As Rectangle, ByVal textBounds As Rectangle, ByVal clipBounds As Rectangle, ByVal flags As TextFormatFlags)
+    Public Sub New(ByVal g As Graphics, ByVal state As ItemState, ByVal bounds As Rectangle, ByVal imageBounds As Rectangle, ByVal textBounds As Rectangle, ByVal flags As TextFormatFlags)
         m_graphics = g
         m_state = state
         m_bounds = bounds
+        Me.m_imageBounds = imageBounds
         Me.m_textBounds = textBounds
-        Me.m_clipBounds = clipBounds
         Me.m_flags = flags
     End Sub
 
@@ -39,12 +39,12 @@ Friend NotInheritable Class TextRenderArgs
     ''' Rectangle is a structure, so every getter returns a copy, and changing it does not affect
     ''' the stored value.
     ''' </summary>
-    Public Function GetTextBounds() As Rectangle
-        Return m_textBounds
+    Public Function GetImageBounds() As Rectangle
+        Return m_imageBounds
     End Function
 
-    Public Function GetClipBounds() As Rectangle
-        Return m_clipBounds
+    Public Function GetTextBounds() As Rectangle
+        Return m_textBounds
     End Function
 
     Public Function GetFormatFlags() As TextFormatFlags

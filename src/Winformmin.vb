@@ -17,15 +17,15 @@ Friend NotInheritable Class ImageTextPainter
     End Sub
     Private Sub DrawEnabled(e As TextRenderArgs)
         If Image IsNot Nothing Then
-            e.GetGraphics().DrawImage(Image, e.GetTextBounds())
+            e.GetGraphics().DrawImage(Image, e.GetImageBounds())
         End If
-        TextRenderer.DrawText(e.GetGraphics(), Text, Font, e.GetClipBounds(), ForeColor, e.GetFormatFlags())
+        TextRenderer.DrawText(e.GetGraphics(), Text, Font, e.GetTextBounds(), ForeColor, e.GetFormatFlags())
     End Sub
     Private Sub DrawDisabled(e As TextRenderArgs)
         If Image IsNot Nothing Then
-            GradientPainter.DrawImage(e.GetGraphics(), Image, e.GetTextBounds())
+            GradientPainter.DrawImage(e.GetGraphics(), Image, e.GetImageBounds())
         End If
-        TextRenderer.DrawText(e.GetGraphics(), Text, Font, e.GetClipBounds(), ThemeColors.NeutralGray(), e.GetFormatFlags())
+        TextRenderer.DrawText(e.GetGraphics(), Text, Font, e.GetTextBounds(), ThemeColors.NeutralGray(), e.GetFormatFlags())
     End Sub
 End Class
 
