@@ -25,26 +25,25 @@ Friend NotInheritable Class ComboButtonPaintArgs
     End Function
 
     ''' <summary>
-    ''' Gets the bounding rectangle.
+    ''' Gets the image rectangle.
     ''' </summary>
-    Private _bounds As Rectangle
+    Private _imageBounds As Rectangle
     ''' <summary>
-    ''' The whole control area passed in by the painter, used for the button's background and
-    ''' border.
+    ''' Where the painter placed the button's image; empty when there is no image.
     ''' </summary>
-    Public Function Bounds() As Rectangle
-        Return Me._bounds
+    Public Function ImageBounds() As Rectangle
+        Return Me._imageBounds
     End Function
 
     ''' <summary>
-    ''' Gets the clip rectangle.
+    ''' Gets the text rectangle.
     ''' </summary>
-    Private _clipBounds As Rectangle
+    Private _textBounds As Rectangle
     ''' <summary>
-    ''' The area for the selected text, next to the button.
+    ''' The area the painter laid out for the button's text.
     ''' </summary>
-    Public Function ClipBounds() As Rectangle
-        Return Me._clipBounds
+    Public Function TextBounds() As Rectangle
+        Return Me._textBounds
     End Function
 
     ''' <summary>
@@ -59,11 +58,11 @@ Friend NotInheritable Class ComboButtonPaintArgs
         Return Me._textFlags
     End Function
 
-    Public Sub New(ByVal graphics As Graphics, ByVal state As ItemState, ByVal bounds As Rectangle, ByVal clipBounds As Rectangle, ByVal textFlags As TextFormatFlags)
+    Public Sub New(ByVal graphics As Graphics, ByVal state As ItemState, ByVal imageBounds As Rectangle, ByVal textBounds As Rectangle, ByVal textFlags As TextFormatFlags)
         Me._graphics = graphics
         Me._state = state
-        Me._bounds = bounds
-        Me._clipBounds = clipBounds
+        Me._imageBounds = imageBounds
+        Me._textBounds = textBounds
         Me._textFlags = textFlags
     End Sub
 End Class

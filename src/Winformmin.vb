@@ -579,17 +579,17 @@ Friend NotInheritable Class RoundedBorderPainter
                 GradientPainter.FillGradientRectangle(e.Graphics, ClientRectangle, ThemeColors.BlueAccent(), ThemeColors.DeepBlue(), 90.0F)
         End Select
         If Image IsNot Nothing Then
-            e.Graphics.DrawImage(Image, e.Bounds)
+            e.Graphics.DrawImage(Image, e.ImageBounds)
         End If
-        TextRenderer.DrawText(e.Graphics, Text, Font, e.ClipBounds, ForeColor, e.TextFlags)
+        TextRenderer.DrawText(e.Graphics, Text, Font, e.TextBounds, ForeColor, e.TextFlags)
     End Sub
     Private Sub DrawDisabled(e As ComboButtonPaintArgs)
         ' The disabled look ignores State, so it has no hover or pressed variant.
         e.Graphics.Clear(ThemeColors.Midnight())
         If Image IsNot Nothing Then
-            GradientPainter.DrawImage(e.Graphics, Image, e.Bounds)
+            GradientPainter.DrawImage(e.Graphics, Image, e.ImageBounds)
         End If
-        TextRenderer.DrawText(e.Graphics, Text, Font, e.ClipBounds, ThemeColors.NeutralGray(), e.TextFlags)
+        TextRenderer.DrawText(e.Graphics, Text, Font, e.TextBounds, ThemeColors.NeutralGray(), e.TextFlags)
     End Sub
 End Class
 
