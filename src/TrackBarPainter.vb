@@ -22,11 +22,11 @@ Friend NotInheritable Class TrackBarPainter
     '''
     '''-----------------------------------------------------------------------------
     Private Sub DrawTicks(ByVal e As ButtonPaintEventArgs)
-        Dim direction As Integer
-        Dim directionInDegrees As Integer
+        Dim tickX As Integer
+        Dim tickY As Integer
         Dim i As Integer
 
-        Dim TickLength As Rectangle
+        Dim tickBand As Rectangle
         ' These rectangles are the bands the tick lines span. For a horizontal TopLeft style with
         ' ThumbBounds.Y = 20, the band runs from y = 10 to y = 17, which ends 3 pixels above the
         ' thumb.
@@ -34,17 +34,17 @@ Friend NotInheritable Class TrackBarPainter
             Case TickStyle.TopLeft
                 ' Calculate tick lengths
                 If (Orientation = Orientation.Horizontal) Then
-                    TickLength = New Rectangle(0, e.ThumbBounds.Y - 10, Width, 7)
+                    tickBand = New Rectangle(0, e.ThumbBounds.Y - 10, Width, 7)
                 Else
-                    TickLength = New Rectangle(0, 0, 7, Height)
+                    tickBand = New Rectangle(0, 0, 7, Height)
                 End If
 
             Case TickStyle.BottomRight
                 ' Calculate tick lengths
                 If (Orientation = Orientation.Horizontal) Then
-                    TickLength = New Rectangle(0, e.ThumbBounds.Bottom + 2, Width, 7)
+                    tickBand = New Rectangle(0, e.ThumbBounds.Bottom + 2, Width, 7)
                 Else
-                    TickLength = New Rectangle(e.ThumbBounds.Right + 2, 0, 7, Height)
+                    tickBand = New Rectangle(e.ThumbBounds.Right + 2, 0, 7, Height)
                 End If
 
             ' With ticks on both sides, one band covers both sides. For ThumbBounds.Y = 20 and
@@ -53,9 +53,9 @@ Friend NotInheritable Class TrackBarPainter
             Case Else ' TickStyle.Both
                 ' Calculate tick lengths
                 If (Orientation = Orientation.Horizontal) Then
-                    TickLength = New Rectangle(0, e.ThumbBounds.Y - 10, Width, e.ThumbBounds.Height + 19)
+                    tickBand = New Rectangle(0, e.ThumbBounds.Y - 10, Width, e.ThumbBounds.Height + 19)
                 Else
-                    TickLength = New Rectangle(e.ThumbBounds.X - 10, 0, e.ThumbBounds.Width + 19, Height)
+                    tickBand = New Rectangle(e.ThumbBounds.X - 10, 0, e.ThumbBounds.Width + 19, Height)
                 End If
         End Select
 
@@ -66,8 +66,8 @@ Friend NotInheritable Class TrackBarPainter
             e.Graphics.ExcludeClip(New Rectangle(0, e.ThumbBounds.Y - 2, Width, e.ThumbBounds.Height + 4))
 
             For i = 0 To e.TickPositions().Length - 1
-                direction = e.TickPositions()(i)
-                e.Graphics.DrawLine(PenPalette.GetPen09(), direction, TickLength.Y, direction, TickLength.Bottom)
+                tickX = e.TickPositions()(i)
+                e.Graphics.DrawLine(PenPalette.GetPen09(), tickX, tickBand.Y, tickX, tickBand.Bottom)
             Next
 
             ' These two lines mark the thumb centre at its first and last positions. For
@@ -76,20 +76,20 @@ Friend NotInheritable Class TrackBarPainter
             Dim center1 As Integer = e.ChannelBounds.X + e.ThumbBounds.Size.Width \ 2
             Dim center2 As Integer = e.ChannelBounds.Right - e.ThumbBounds.Size.Width \ 2
 
-            e.Graphics.DrawLine(PenPalette.GetPen08(), center1, TickLength.Y, center1, TickLength.Bottom)
-            e.Graphics.DrawLine(PenPalette.GetPen08(), center2, TickLength.Y, center2, TickLength.Bottom)
+            e.Graphics.DrawLine(PenPalette.GetPen08(), center1, tickBand.Y, center1, tickBand.Bottom)
+            e.Graphics.DrawLine(PenPalette.GetPen08(), center2, tickBand.Y, center2, tickBand.Bottom)
         Else
             e.Graphics.ExcludeClip(New Rectangle(e.ThumbBounds.X - 2, 0, e.ThumbBounds.Width + 4, Height))
             For i = 0 To e.TickPositions().Length - 1
-                directionInDegrees = e.TickPositions()(i)
-                e.Graphics.DrawLine(PenPalette.GetPen09(), TickLength.X, directionInDegrees, TickLength.Right, directionInDegrees)
+                tickY = e.TickPositions()(i)
+                e.Graphics.DrawLine(PenPalette.GetPen09(), tickBand.X, tickY, tickBand.Right, tickY)
             Next
 
             Dim topTickMiddle As Integer = e.ChannelBounds.Y + e.ThumbBounds.Size.Height \ 2
             Dim bottomTickMiddle As Integer = e.ChannelBounds.Bottom - e.ThumbBounds.Size.Height \ 2
 
-            e.Graphics.DrawLine(PenPalette.GetPen09(), TickLength.X, topTickMiddle, TickLength.Right, topTickMiddle)
-            e.Graphics.DrawLine(PenPalette.GetPen09(), TickLength.X, bottomTickMiddle, TickLength.Right, bottomTickMiddle)
+            e.Graphics.DrawLine(PenPalette.GetPen09(), tickBand.X, topTickMiddle, tickBand.Right, topTickMiddle)
+            e.Graphics.DrawLine(PenPalette.GetPen09(), tickBand.X, bottomTickMiddle, tickBand.Right, bottomTickMiddle)
         End If
 
         ' The clip is reset here, or the channel and thumb drawn next would be cut by the excluded
