@@ -7,7 +7,7 @@ Imports System.Runtime.InteropServices
 Friend MustInherit Class TickedTrackBar
     Inherits TrackBar
 
-    Private _mouseInControl As Boolean
+    Private _mouseOverThumb As Boolean
     Private _isDragging As Boolean
     Private _lParam As IntPtr
 
@@ -41,8 +41,7 @@ Friend MustInherit Class TickedTrackBar
 
         Dim trackBarState As ItemState = GetTrackBarState()
 
-        Dim target As New ButtonPaintEventArgs(e.Graphics, trackBarState, tickValues, channelRect, thumbRect, selectedRect)
-        PaintTicks(target)
+        PaintTicks(New ButtonPaintEventArgs(e.Graphics, trackBarState, tickValues, channelRect, thumbRect, selectedRect))
     End Sub
 
     Private Function GetThumbRectangle() As Rectangle
@@ -124,7 +123,7 @@ Friend MustInherit Class TickedTrackBar
 
     Private Function GetTrackBarState() As ItemState
         If _isDragging Then Return ItemState.Pressed
-        If _mouseInControl Then Return ItemState.Hot
+        If _mouseOverThumb Then Return ItemState.Hot
         Return ItemState.Normal
     End Function
 
@@ -134,9 +133,9 @@ Friend MustInherit Class TickedTrackBar
     ''' changes, not on every move.
     ''' </summary>
     Protected Overrides Sub OnMouseMove(ByVal e As MouseEventArgs)
-        Dim ircMouseInOnMouseMove As Boolean = IsThumbRectangle(e.Location)
-        If _mouseInControl <> ircMouseInOnMouseMove Then
-            _mouseInControl = ircMouseInOnMouseMove
+        Dim overThumb As Boolean = IsOverThumb(e.Location)
+        If _mouseOverThumb <> overThumb Then
+            _mouseOverThumb = overThumb
 
             Invalidate()
         End If
@@ -146,7 +145,7 @@ Friend MustInherit Class TickedTrackBar
 
 
     Protected Overrides Sub OnMouseLeave(e As EventArgs)
-        _mouseInControl = False
+        _mouseOverThumb = False
 
         Invalidate()
         MyBase.OnMouseLeave(e)
@@ -155,7 +154,7 @@ Friend MustInherit Class TickedTrackBar
     Protected Overrides Sub OnMouseDown(e As MouseEventArgs)
         ' Pressed is shown only when the press starts on the thumb. A click elsewhere on the track
         ' does not count as dragging.
-        _isDragging = IsThumbRectangle(e.Location)
+        _isDragging = IsOverThumb(e.Location)
 
         Invalidate()
         MyBase.OnMouseDown(e)
@@ -168,7 +167,7 @@ Friend MustInherit Class TickedTrackBar
         MyBase.OnMouseUp(e)
     End Sub
 
-    Private Function IsThumbRectangle(ByVal location As Point) As Boolean
+    Private Function IsOverThumb(ByVal location As Point) As Boolean
         Return GetThumbRectangle().Contains(location)
     End Function
 End Class
