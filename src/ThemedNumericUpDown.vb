@@ -94,11 +94,11 @@ Friend MustInherit Class ThemedNumericUpDown : Inherits NumericUpDown
 		' answers HTCLIENT (1), so the padding frame behaves as client area for the mouse.
 		If (m.Msg = 132) Then
 			' Only the low 32 bits count; a 64-bit process may hand them zero-extended.
-			Dim value1 As Integer = CInt(m.LParam.ToInt64() << 32 >> 32)
+			Dim packedPoint As Integer = CInt(m.LParam.ToInt64() << 32 >> 32)
 			' The shifts sign-extend each 16-bit half, so negative screen coordinates on
 			' multi-monitor setups survive. For example, 0x0005FFFE gives x = -2, y = 5.
-			Dim point1 As New Point(value1 << 16 >> 16, value1 >> 16)
-			If Me.FullBounds.Contains(MyBase.PointToClient(Me.GetMousePosition(point1))) Then
+			Dim screenPoint As New Point(packedPoint << 16 >> 16, packedPoint >> 16)
+			If Me.FullBounds.Contains(MyBase.PointToClient(Me.GetMousePosition(screenPoint))) Then
 				m.Result = New IntPtr(1)
 			End If
 			Return
@@ -107,13 +107,13 @@ Friend MustInherit Class ThemedNumericUpDown : Inherits NumericUpDown
 			' at NCCALCSIZE_PARAMS, whose first rectangle becomes the client area. Shrinking it by
 			' the padding reserves the frame.
 			If (m.WParam = IntPtr.Zero) Then
-				Dim cs As NativeMethods.NativeRect = DirectCast(Marshal.PtrToStructure(m.LParam, GetType(NativeMethods.NativeRect)), NativeMethods.NativeRect)
-				cs = Me.GetCalcSize(cs)
-				Marshal.StructureToPtr(cs, m.LParam, False)
+				Dim rect As NativeMethods.NativeRect = DirectCast(Marshal.PtrToStructure(m.LParam, GetType(NativeMethods.NativeRect)), NativeMethods.NativeRect)
+				rect = Me.GetCalcSize(rect)
+				Marshal.StructureToPtr(rect, m.LParam, False)
 			Else
-				Dim pars As NativeMethods.NcCalcSizeParams = DirectCast(Marshal.PtrToStructure(m.LParam, GetType(NativeMethods.NcCalcSizeParams)), NativeMethods.NcCalcSizeParams)
-				pars.Rgrc0 = Me.GetCalcSize(pars.Rgrc0)
-				Marshal.StructureToPtr(pars, m.LParam, False)
+				Dim calcParams As NativeMethods.NcCalcSizeParams = DirectCast(Marshal.PtrToStructure(m.LParam, GetType(NativeMethods.NcCalcSizeParams)), NativeMethods.NcCalcSizeParams)
+				calcParams.Rgrc0 = Me.GetCalcSize(calcParams.Rgrc0)
+				Marshal.StructureToPtr(calcParams, m.LParam, False)
 			End If
 		ElseIf (m.Msg = &H85) Then
 			' WM_NCPAINT is handled fully here. The base is not called, so the default border is
@@ -129,65 +129,63 @@ Friend MustInherit Class ThemedNumericUpDown : Inherits NumericUpDown
 	''' </summary>
 	Private Sub PaintArrows()
 		'Create rectangles needed to draw the arrows.
-		Dim rect1 As New Rectangle(0, 0, MyBase.Width, MyBase.Height)
-		Dim rect2 As Rectangle = Me.UpArrowRectangle()
-		Dim rect3 As Rectangle = Me.DownArrowRectangle()
-		Dim state1 As ItemState = Me.GetUpArrowState()
-		Dim state2 As ItemState = Me.GetDownArrowState()
+		Dim windowRect As New Rectangle(0, 0, MyBase.Width, MyBase.Height)
+		Dim upRect As Rectangle = Me.UpArrowRectangle()
+		Dim downRect As Rectangle = Me.DownArrowRectangle()
+		Dim upState As ItemState = Me.GetUpArrowState()
+		Dim downState As ItemState = Me.GetDownArrowState()
 		' The clip spans both arrows, plus one pixel to the left. For an up rectangle (60, 2, 16,
 		' 10), the clip is (59, 2, 17, 20).
-		Dim clip1 As New Rectangle(rect2.X - 1, rect2.Y, rect2.Width + 1, rect2.Height * 2)
+		Dim clip As New Rectangle(upRect.X - 1, upRect.Y, upRect.Width + 1, upRect.Height * 2)
 		' Get the device context of the whole window.
-		Dim graphic1 As IntPtr = NativeMethods.GetWindowDC(MyBase.Handle)
+		Dim windowDC As IntPtr = NativeMethods.GetWindowDC(MyBase.Handle)
 		' Paint through a buffer.
-		Dim graphics1 As BufferedGraphics = BufferedGraphicsManager.Current.Allocate(graphic1, clip1)
+		Dim buffer As BufferedGraphics = BufferedGraphicsManager.Current.Allocate(windowDC, clip)
 		' Get the graphic from BufferedGraphics
-		Dim graphics2 As Graphics = graphics1.Graphics
+		Dim g As Graphics = buffer.Graphics
 		' Limit the painting to the arrows.
-		graphics2.SetClip(clip1)
+		g.SetClip(clip)
 		' Pass graphics and rectangles to renderer
-		Dim args1 As New ArrowPaintArgs(graphics2, state1, state2, rect1, rect2, rect3, clip1)
-		Me.Paint(args1)
+		Me.Paint(New ArrowPaintArgs(g, upState, downState, windowRect, upRect, downRect, clip))
 		' Render the graphics by BufferedGraphics
-		graphics1.Render()
+		buffer.Render()
 		' Clean up the BufferedGraphics
-		graphics1.Dispose()
+		buffer.Dispose()
 		' Release the device context
-		NativeMethods.ReleaseDC(MyBase.Handle, graphic1)
+		NativeMethods.ReleaseDC(MyBase.Handle, windowDC)
 	End Sub
 	Private Sub PaintFrame(ByVal bounds As Rectangle)
 		' Get the device context of the whole window.
-		Dim graphic1 As IntPtr = NativeMethods.GetWindowDC(MyBase.Handle)
+		Dim windowDC As IntPtr = NativeMethods.GetWindowDC(MyBase.Handle)
 		' Paint through a buffer.
-		Dim graphics1 As BufferedGraphics = BufferedGraphicsManager.Current.Allocate(graphic1, bounds)
+		Dim buffer As BufferedGraphics = BufferedGraphicsManager.Current.Allocate(windowDC, bounds)
 		' Get the graphic from BufferedGraphics
-		Dim graphics2 As Graphics = graphics1.Graphics
+		Dim g As Graphics = buffer.Graphics
 		' Limit the painting to the given part of the frame.
-		graphics2.SetClip(bounds)
+		g.SetClip(bounds)
 		' Pass graphics and rectangles to renderer
-		Dim args1 As New CustomPaintEventArgs(graphics2, bounds, Me.GetContentRectangle())
-		Me.Paint(args1)
+		Me.Paint(New CustomPaintEventArgs(g, bounds, Me.GetContentRectangle()))
 		' Render the graphics by BufferedGraphics
-		graphics1.Render()
+		buffer.Render()
 		' Clean up the BufferedGraphics
-		graphics1.Dispose()
+		buffer.Dispose()
 		' Release the device context
-		NativeMethods.ReleaseDC(MyBase.Handle, graphic1)
+		NativeMethods.ReleaseDC(MyBase.Handle, windowDC)
 	End Sub
 	Private Sub PaintNC()
 		'Get the rectangles of the non client area
-		Dim rect1 As New Rectangle(0, 0, MyBase.Width, Me._itemPadding.Top)
-		Dim rect2 As New Rectangle(0, MyBase.Height - Me._itemPadding.Bottom, MyBase.Width, Me._itemPadding.Bottom)
-		Dim rect3 As New Rectangle(0, rect1.Bottom, Me._itemPadding.Left, MyBase.Height - Me._itemPadding.Top - Me._itemPadding.Bottom)
-		Dim rect4 As New Rectangle(MyBase.Width - Me._itemPadding.Right, rect1.Bottom, Me._itemPadding.Right, MyBase.Height - Me._itemPadding.Top - Me._itemPadding.Bottom)
+		Dim topRect As New Rectangle(0, 0, MyBase.Width, Me._itemPadding.Top)
+		Dim bottomRect As New Rectangle(0, MyBase.Height - Me._itemPadding.Bottom, MyBase.Width, Me._itemPadding.Bottom)
+		Dim leftRect As New Rectangle(0, topRect.Bottom, Me._itemPadding.Left, MyBase.Height - Me._itemPadding.Top - Me._itemPadding.Bottom)
+		Dim rightRect As New Rectangle(MyBase.Width - Me._itemPadding.Right, topRect.Bottom, Me._itemPadding.Right, MyBase.Height - Me._itemPadding.Top - Me._itemPadding.Bottom)
 		' Paint top non client area.
-		Me.PaintFrame(rect1)
+		Me.PaintFrame(topRect)
 		' Paint bottom non client area.
-		Me.PaintFrame(rect2)
+		Me.PaintFrame(bottomRect)
 		' Paint left non client area.
-		Me.PaintFrame(rect3)
+		Me.PaintFrame(leftRect)
 		' Paint right non client area.
-		Me.PaintFrame(rect4)
+		Me.PaintFrame(rightRect)
 		' Paint the arrows.
 		Me.PaintArrows()
 	End Sub
@@ -221,29 +219,28 @@ Friend MustInherit Class ThemedNumericUpDown : Inherits NumericUpDown
 	Private Function GetArrowsRectangle() As Rectangle
 		' The child's bounds are in client coordinates. Offsetting by the padding puts them in
 		' window coordinates, the space that PaintArrows and GetMousePosition use.
-		Dim rect1 As Rectangle = MyBase.Controls(0).Bounds
-		rect1.Offset(Me._itemPadding.Left, Me._itemPadding.Top)
-		rect1.Height += 1
-		rect1.X += 1
-		Return rect1
+		Dim rect As Rectangle = MyBase.Controls(0).Bounds
+		rect.Offset(Me._itemPadding.Left, Me._itemPadding.Top)
+		rect.Height += 1
+		rect.X += 1
+		Return rect
 	End Function
 	Private Function UpArrowRectangle() As Rectangle
-		Dim rect1 As Rectangle = Me.GetArrowsRectangle()
+		Dim rect As Rectangle = Me.GetArrowsRectangle()
 		' Integer halving. With an odd height such as 21, each arrow gets 10 rows and the last row
 		' belongs to neither.
-		rect1.Height \= 2
-		Return rect1
+		rect.Height \= 2
+		Return rect
 	End Function
 	Private Function DownArrowRectangle() As Rectangle
-		Dim rect1 As Rectangle = Me.UpArrowRectangle()
-		rect1.Y += rect1.Height
-		Return rect1
+		Dim rect As Rectangle = Me.UpArrowRectangle()
+		rect.Y += rect.Height
+		Return rect
 	End Function
 
 	Private Function IsPaddingCustomized() As Boolean
-		Dim padding1 As Padding = Me.ItemPadding
 		Dim defaultPadding As Padding = New Padding(2)
-		If (padding1.Equals(defaultPadding)) Then
+		If (Me.ItemPadding.Equals(defaultPadding)) Then
 			Return False
 		End If
 		Return True
@@ -277,18 +274,18 @@ Friend MustInherit Class ThemedNumericUpDown : Inherits NumericUpDown
 		MyBase.OnMouseDown(e)
 	End Sub
 	Protected Overrides Sub OnMouseMove(ByVal e As MouseEventArgs)
-		Dim flag1 As Boolean = True
-		Dim point1 As Point = GetMousePosition(e.Location)
-		If (UpArrowRectangle().Contains(point1)) Then
+		Dim overArrows As Boolean = True
+		Dim position As Point = GetMousePosition(e.Location)
+		If (UpArrowRectangle().Contains(position)) Then
 			RequestHotPart(HotPart.Up)
-		ElseIf (DownArrowRectangle().Contains(point1)) Then
+		ElseIf (DownArrowRectangle().Contains(position)) Then
 			RequestHotPart(HotPart.Down)
 		Else
-			flag1 = False
+			overArrows = False
 			RequestHotPart(HotPart.None)
 		End If
 		' Over the arrows the cursor is the arrow pointer. Elsewhere it is the text I-beam.
-		If (flag1) Then
+		If (overArrows) Then
 			MyBase.Cursor = Cursors.Default
 		Else
 			MyBase.Cursor = Cursors.IBeam
