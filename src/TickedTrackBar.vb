@@ -174,22 +174,22 @@ End Class
 
 
 ''' <summary>
-''' Carries a graphics object plus the channel rectangle, returned by GetClipRectangle, and the
-''' selected channel rectangle, returned by GetBounds.
+''' Carries a graphics object plus the clip rectangle, returned by GetClipRectangle, and the
+''' content rectangle, returned by GetContentBounds.
 ''' </summary>
 <System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Advanced)>
 Friend NotInheritable Class CustomPaintEventArgs
     Inherits EventArgs
     Private fGraphics As System.Drawing.Graphics
-    Private fRectangleChannel As Rectangle
-    Private fRectangleSelectedChannel As Rectangle
+    Private fClipRectangle As Rectangle
+    Private fContentBounds As Rectangle
 
 
 
-    Public Sub New(ByVal graphics As System.Drawing.Graphics, ByVal rectangleChannel As Rectangle, ByVal rectangleSelectedChannel As Rectangle)
+    Public Sub New(ByVal graphics As System.Drawing.Graphics, ByVal clipRectangle As Rectangle, ByVal contentBounds As Rectangle)
         fGraphics = graphics
-        fRectangleChannel = rectangleChannel
-        fRectangleSelectedChannel = rectangleSelectedChannel
+        fClipRectangle = clipRectangle
+        fContentBounds = contentBounds
     End Sub
 
 
@@ -198,10 +198,10 @@ Friend NotInheritable Class CustomPaintEventArgs
     End Function
 
     Public Function GetClipRectangle() As Rectangle
-        Return fRectangleChannel
+        Return fClipRectangle
     End Function
 
-    Public Function GetBounds() As Rectangle
-        Return fRectangleSelectedChannel
+    Public Function GetContentBounds() As Rectangle
+        Return fContentBounds
     End Function
 End Class
