@@ -17,13 +17,12 @@ Friend MustInherit Class CustomRenderMenuStrip
 		Dim dispatcher As New CustomToolStripRenderer()
 		' Each handler registered here only forwards its arguments to one MustOverride member. A
 		' derived class therefore has to implement all nine paint members, even ones it leaves
-		' empty. The check step goes to PaintItemImage, which draws the check glyph, and the image
-		' step to PaintItemImageBackground, which draws the item's image.
+		' empty.
 		dispatcher.AddBackgroundRenderHandler(AddressOf OnRenderToolStripBackgroundHandler)
 		dispatcher.AddBorderRenderHandler(AddressOf OnRenderToolStripBorderHandler)
-		dispatcher.AddGripRenderHandler(AddressOf OnRenderOverflowHandler)
-		dispatcher.AddItemCheckRenderHandler(AddressOf OnRenderItemImageHandler)
-		dispatcher.AddItemImageRenderHandler(AddressOf OnRenderItemImageBackgroundHandler)
+		dispatcher.AddGripRenderHandler(AddressOf OnRenderGripHandler)
+		dispatcher.AddItemCheckRenderHandler(AddressOf OnRenderItemCheckHandler)
+		dispatcher.AddItemImageRenderHandler(AddressOf OnRenderItemImageHandler)
 		dispatcher.AddItemTextRenderHandler(AddressOf OnRenderItemTextHandler)
 		dispatcher.AddMenuItemBackgroundRenderHandler(AddressOf OnRenderItemBackgroundHandler)
 		dispatcher.AddArrowRenderHandler(AddressOf OnRenderArrowHandler)
@@ -73,11 +72,11 @@ Friend MustInherit Class CustomRenderMenuStrip
 
 	Public MustOverride Sub PaintToolStripBorder(ByVal e As ToolStripRenderEventArgs)
 
-	Public MustOverride Sub PaintToolStripOverflow(ByVal e As ToolStripRenderEventArgs)
+	Public MustOverride Sub PaintGrip(ByVal e As ToolStripRenderEventArgs)
+
+	Public MustOverride Sub PaintItemCheck(ByVal e As ToolStripItemImageRenderEventArgs)
 
 	Public MustOverride Sub PaintItemImage(ByVal e As ToolStripItemImageRenderEventArgs)
-
-	Public MustOverride Sub PaintItemImageBackground(ByVal e As ToolStripItemImageRenderEventArgs)
 
 	Public MustOverride Sub PaintItemText(ByVal e As ToolStripItemTextRenderEventArgs)
 
@@ -102,19 +101,19 @@ Friend MustInherit Class CustomRenderMenuStrip
 		PaintToolStripBorder(e)
 	End Sub
 
-	Private Sub OnRenderOverflowHandler(ByVal sender As Object,
+	Private Sub OnRenderGripHandler(ByVal sender As Object,
 	  ByVal e As ToolStripRenderEventArgs)
-		PaintToolStripOverflow(e)
+		PaintGrip(e)
+	End Sub
+
+	Private Sub OnRenderItemCheckHandler(ByVal sender As Object,
+	  ByVal e As ToolStripItemImageRenderEventArgs)
+		PaintItemCheck(e)
 	End Sub
 
 	Private Sub OnRenderItemImageHandler(ByVal sender As Object,
 	  ByVal e As ToolStripItemImageRenderEventArgs)
 		PaintItemImage(e)
-	End Sub
-
-	Private Sub OnRenderItemImageBackgroundHandler(ByVal sender As Object,
-	  ByVal e As ToolStripItemImageRenderEventArgs)
-		PaintItemImageBackground(e)
 	End Sub
 
 	Private Sub OnRenderItemTextHandler(ByVal sender As Object,

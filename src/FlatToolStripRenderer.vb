@@ -9,7 +9,7 @@ Friend NotInheritable Class FlatToolStripRenderer
         ControlPaint.DrawBorder(e.Graphics, MyBase.ClientRectangle, ThemeColors.Ink(), ButtonBorderStyle.Solid)
     End Sub
 
-    Public Overrides Sub PaintToolStripOverflow(ByVal e As System.Windows.Forms.ToolStripRenderEventArgs)
+    Public Overrides Sub PaintGrip(ByVal e As System.Windows.Forms.ToolStripRenderEventArgs)
     End Sub
 
     Public Overrides Sub PaintSeparator(ByVal e As System.Windows.Forms.ToolStripSeparatorRenderEventArgs)
@@ -33,7 +33,7 @@ Friend NotInheritable Class FlatToolStripRenderer
         End If
     End Sub
 
-    Public Overrides Sub PaintItemImage(ByVal e As System.Windows.Forms.ToolStripItemImageRenderEventArgs)
+    Public Overrides Sub PaintItemCheck(ByVal e As System.Windows.Forms.ToolStripItemImageRenderEventArgs)
         If e.Item.Enabled Then
             IconPainter.DrawDefaultGlyph(e.Graphics, e.ImageRectangle, ThemeColors.BlueAccent())
         Else
@@ -41,7 +41,7 @@ Friend NotInheritable Class FlatToolStripRenderer
         End If
     End Sub
 
-    Public Overrides Sub PaintItemImageBackground(ByVal e As System.Windows.Forms.ToolStripItemImageRenderEventArgs)
+    Public Overrides Sub PaintItemImage(ByVal e As System.Windows.Forms.ToolStripItemImageRenderEventArgs)
         If e.Item.Enabled Then
             e.Graphics.DrawImage(e.Image, e.ImageRectangle)
         Else
