@@ -51,25 +51,24 @@ Friend MustInherit Class CustomToolTip
         ' when the title is empty.
         Dim hasTitle = (Me.ToolTipIcon <> ToolTipIcon.None OrElse Not String.IsNullOrEmpty(Me.ToolTipTitle))
 
-        Dim ttFlags As TextFormatFlags = GetTextFormatFlags(e.AssociatedControl.RightToLeft)
+        Dim textFlags As TextFormatFlags = GetTextFormatFlags(e.AssociatedControl.RightToLeft)
         ' The title is measured on a single line. Body text wraps only when a title sits above it.
-        Dim innerFlags As TextFormatFlags =
+        Dim titleFlags As TextFormatFlags =
             GetTextFormatFlags(e.AssociatedControl.RightToLeft) Or
             TextFormatFlags.SingleLine
         If hasTitle Then
-            ttFlags = ttFlags Or TextFormatFlags.WordBreak
+            textFlags = textFlags Or TextFormatFlags.WordBreak
         Else
             ' With no title, the text is centred vertically with no padding.
-            ttFlags = ttFlags Or TextFormatFlags.VerticalCenter Or
+            textFlags = textFlags Or TextFormatFlags.VerticalCenter Or
                       TextFormatFlags.NoPadding
         End If
 
         Dim iconBounds = GetIconBounds()
-        Dim titleBounds = GetTitleBounds(iconBounds, e.Bounds, titleFont, innerFlags)
-        Dim textBounds = GetTextBounds(iconBounds, titleBounds, e.Bounds, e.Font, ttFlags, e.ToolTipText, hasTitle)
+        Dim titleBounds = GetTitleBounds(iconBounds, e.Bounds, titleFont, titleFlags)
+        Dim textBounds = GetTextBounds(iconBounds, titleBounds, e.Bounds, e.Font, textFlags, e.ToolTipText, hasTitle)
 
-        Dim ttea = New TextRenderEventArgs(e.Graphics, e.Bounds, iconBounds, textBounds, titleBounds, ttFlags, innerFlags, e.Font, titleFont, e.ToolTipText)
-        DrawLayout(ttea)
+        DrawLayout(New TextRenderEventArgs(e.Graphics, e.Bounds, iconBounds, textBounds, titleBounds, textFlags, titleFlags, e.Font, titleFont, e.ToolTipText))
         titleFont.Dispose()
     End Sub
 
@@ -122,15 +121,15 @@ Friend MustInherit Class CustomToolTip
     End Function
 
     Private Function GetTextFormatFlags(ByVal rtlLayout As RightToLeft) As TextFormatFlags
-        Dim ttFlags As TextFormatFlags = 0
+        Dim flags As TextFormatFlags = 0
 
         ' NoPrefix shows "&" literally when StripAmpersands is off.
         If Not Me.StripAmpersands Then
-            ttFlags = ttFlags Or TextFormatFlags.NoPrefix
+            flags = flags Or TextFormatFlags.NoPrefix
         End If
         If rtlLayout = RightToLeft.Yes Then
-            ttFlags = ttFlags Or TextFormatFlags.RightToLeft
+            flags = flags Or TextFormatFlags.RightToLeft
         End If
-        Return ttFlags
+        Return flags
     End Function
 End Class
