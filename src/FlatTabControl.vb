@@ -164,7 +164,7 @@ Friend NotInheritable Class FlatTabControl
         For Each page As TabPage In TabPages
             ' Pages copy the parent's BackColor here and when they are added. The colour is copied
             ' only at those two points.
-            CType(page, Control).BackColor = GetTabParentBackColor()
+            page.BackColor = GetTabParentBackColor()
         Next
         MyBase.OnHandleCreated(e)
     End Sub
