@@ -233,8 +233,7 @@ Friend MustInherit Class CustomCheckBox
     Protected NotOverridable Overrides Sub OnPaint(ByVal e As PaintEventArgs)
         Dim state As ItemState = GetItemState()
         Dim alignment As LeftRightAlignment = GetCheckAlignment()
-        Dim args As New HeaderPaintArgs(e.Graphics, state, alignment)
-        PaintContent(args)
+        PaintContent(New HeaderPaintArgs(e.Graphics, state, alignment))
     End Sub
 
     ''' <summary>

@@ -288,9 +288,9 @@ Friend NotInheritable Class HeaderPaintArgs
     Private graphicsValue As System.Drawing.Graphics
     Private state As ItemState
     Private alignmentValue As LeftRightAlignment
-    Public Sub New(drawGraphics As System.Drawing.Graphics, glyphPaintSetting As ItemState, alignment As LeftRightAlignment)
+    Public Sub New(drawGraphics As System.Drawing.Graphics, state As ItemState, alignment As LeftRightAlignment)
         graphicsValue = drawGraphics
-        Me.state = glyphPaintSetting
+        Me.state = state
         Me.alignmentValue = alignment
     End Sub
     Public Function GetGraphics() As System.Drawing.Graphics
