@@ -27,7 +27,7 @@ Friend NotInheritable Class RoundedPathFactory
 			path.AddRectangle(rect)
 		Else
 			' Make sure the radius isn't larger than the width or height of the rectangle
-			Dim cornerDiameter As Single = CSng(Math.Min(Math.Min(rect.Width, rect.Height) / 2.0F, cornerRadius * 2))
+			Dim cornerDiameter As Single = Math.Min(Math.Min(rect.Width, rect.Height) / 2.0F, cornerRadius * 2)
 
 			' Define start point of the corner
 			Dim arc As New RectangleF(rect.Location, New SizeF(cornerDiameter, cornerDiameter))
