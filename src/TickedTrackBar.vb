@@ -9,7 +9,7 @@ Friend MustInherit Class TickedTrackBar
 
     Private _mouseOverThumb As Boolean
     Private _isDragging As Boolean
-    Private _lParam As IntPtr
+    Private _rectBuffer As IntPtr
 
     Public MustOverride Sub PaintTicks(ByVal e As ButtonPaintEventArgs)
 
@@ -19,7 +19,7 @@ Friend MustInherit Class TickedTrackBar
         SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.OptimizedDoubleBuffer Or ControlStyles.UserPaint Or ControlStyles.Opaque, True)
         ' One buffer, reused by every element-rectangle query, so painting does not allocate
         ' unmanaged memory each time.
-        _lParam = Marshal.AllocHGlobal(Marshal.SizeOf(GetType(NativeMethods.NativeRect)))
+        _rectBuffer = Marshal.AllocHGlobal(Marshal.SizeOf(GetType(NativeMethods.NativeRect)))
     End Sub
 
 
@@ -108,12 +108,12 @@ Friend MustInherit Class TickedTrackBar
     End Function
 
     Private Function GetTrackBarElementRect(ByVal element As Integer) As NativeMethods.NativeRect
-        ' The native control writes the rectangle into _lParam, which is then copied back out as a
-        ' structure.
-        Dim msg As Message = Message.Create(Handle, element, IntPtr.Zero, _lParam)
+        ' The native control writes the rectangle into _rectBuffer, which is then copied back out as
+        ' a structure.
+        Dim msg As Message = Message.Create(Handle, element, IntPtr.Zero, _rectBuffer)
         WndProc(msg)
 
-        Return CType(Marshal.PtrToStructure(_lParam, GetType(NativeMethods.NativeRect)), NativeMethods.NativeRect)
+        Return CType(Marshal.PtrToStructure(_rectBuffer, GetType(NativeMethods.NativeRect)), NativeMethods.NativeRect)
     End Function
 
     Protected Overrides Sub OnValueChanged(ByVal e As EventArgs)
