@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Specifies the information needed to 
-''' draw a flat control.
+''' draw a form's caption.
 ''' </summary>
 <System.ComponentModel.EditorBrowsable(
     System.ComponentModel.EditorBrowsableState.Advanced)>
@@ -11,42 +11,42 @@ Public NotInheritable Class FlatPaintEventArgs : Inherits EventArgs
     ''' </summary>
     Private _graphics As Graphics
 
-    Private _bodyState As ItemState, _faceState As ItemState, _borderState As ItemState
-    Private _hot, _pressed, _checked As Boolean, _borderWidth As Integer
-    Private _contentBounds, _glyphBounds, _textBounds, _imageBounds, _focusBounds, _backgroundBounds As Rectangle
+    Private _closeState As ItemState, _maximizeState As ItemState, _minimizeState As ItemState
+    Private _showsIcon, _showsControlBox, _showsMinMaxButtons As Boolean, _borderWidth As Integer
+    Private _captionBounds, _closeBounds, _maximizeBounds, _minimizeBounds, _iconBounds, _titleBounds As Rectangle
 
     ''' <summary>
     ''' Initializes a new instance of the <see cref="FlatPaintEventArgs"/> class.
     ''' </summary>
     Public Sub New(ByVal graphics As Graphics,
-                   ByVal bodyState As ItemState,
-                   ByVal faceState As ItemState,
-                   ByVal borderState As ItemState,
-                   ByVal hot As Boolean,
-                   ByVal pressed As Boolean,
-                   ByVal isChecked As Boolean,
+                   ByVal closeState As ItemState,
+                   ByVal maximizeState As ItemState,
+                   ByVal minimizeState As ItemState,
+                   ByVal showsIcon As Boolean,
+                   ByVal showsControlBox As Boolean,
+                   ByVal showsMinMaxButtons As Boolean,
                    ByVal borderWidth As Integer,
-                   ByVal contentBounds As Rectangle,
-                   ByVal glyphBounds As Rectangle,
-                   ByVal textBounds As Rectangle,
-                   ByVal imageBounds As Rectangle,
-                   ByVal focusBounds As Rectangle,
-                   ByVal backgroundBounds As Rectangle)
+                   ByVal captionBounds As Rectangle,
+                   ByVal closeBounds As Rectangle,
+                   ByVal maximizeBounds As Rectangle,
+                   ByVal minimizeBounds As Rectangle,
+                   ByVal iconBounds As Rectangle,
+                   ByVal titleBounds As Rectangle)
 
         Me._graphics = graphics
-        Me._bodyState = bodyState
-        Me._faceState = faceState
-        Me._borderState = borderState
-        Me._hot = hot
-        Me._pressed = pressed
-        Me._checked = isChecked
+        Me._closeState = closeState
+        Me._maximizeState = maximizeState
+        Me._minimizeState = minimizeState
+        Me._showsIcon = showsIcon
+        Me._showsControlBox = showsControlBox
+        Me._showsMinMaxButtons = showsMinMaxButtons
         Me._borderWidth = borderWidth
-        Me._contentBounds = contentBounds
-        Me._glyphBounds = glyphBounds
-        Me._textBounds = textBounds
-        Me._imageBounds = imageBounds
-        Me._focusBounds = focusBounds
-        Me._backgroundBounds = backgroundBounds
+        Me._captionBounds = captionBounds
+        Me._closeBounds = closeBounds
+        Me._maximizeBounds = maximizeBounds
+        Me._minimizeBounds = minimizeBounds
+        Me._iconBounds = iconBounds
+        Me._titleBounds = titleBounds
     End Sub
 
     ''' <summary>
@@ -57,61 +57,61 @@ Public NotInheritable Class FlatPaintEventArgs : Inherits EventArgs
         Return _graphics
     End Function
 
-    Public Function GetBodyState() As ItemState
-        Return _bodyState
+    Public Function GetCloseState() As ItemState
+        Return _closeState
     End Function
 
-    Public Function GetFaceState() As ItemState
-        Return _faceState
+    Public Function GetMaximizeState() As ItemState
+        Return _maximizeState
     End Function
 
-    Public Function GetBorderState() As ItemState
-        Return _borderState
+    Public Function GetMinimizeState() As ItemState
+        Return _minimizeState
     End Function
 
-    Public Function IsHot() As Boolean
-        Return _hot
+    Public Function ShowsIcon() As Boolean
+        Return _showsIcon
     End Function
 
-    Public Function IsPressed() As Boolean
-        Return _pressed
+    Public Function ShowsControlBox() As Boolean
+        Return _showsControlBox
     End Function
 
-    Public Function IsChecked() As Boolean
-        Return _checked
+    Public Function ShowsMinMaxButtons() As Boolean
+        Return _showsMinMaxButtons
     End Function
 
     Public Function GetBorderWidth() As Integer
         Return _borderWidth
     End Function
 
-    Public Function GetContentBounds() As Rectangle
-        Return _contentBounds
+    Public Function GetCaptionBounds() As Rectangle
+        Return _captionBounds
     End Function
 
-    Public Function GetGlyphBounds() As Rectangle
-        Return _glyphBounds
+    Public Function GetCloseBounds() As Rectangle
+        Return _closeBounds
     End Function
 
-    Public Function GetTextBounds() As Rectangle
-        Return _textBounds
+    Public Function GetMaximizeBounds() As Rectangle
+        Return _maximizeBounds
     End Function
 
     ''' <summary>
-    ''' Gets the Imaged Rectangle.
+    ''' Gets the minimize button Rectangle.
     ''' </summary>
-    ''' <returns>A <see cref="Rectangle"/> that Hold the Image 
+    ''' <returns>A <see cref="Rectangle"/> that Hold the minimize button 
     ''' Bounds.</returns>
-    Public Function GetImageBounds() As Rectangle
-        Return _imageBounds
+    Public Function GetMinimizeBounds() As Rectangle
+        Return _minimizeBounds
     End Function
 
-    Public Function GetFocusBounds() As Rectangle
-        Return _focusBounds
+    Public Function GetIconBounds() As Rectangle
+        Return _iconBounds
     End Function
 
-    Public Function GetBackgroundBounds() As Rectangle
-        Return _backgroundBounds
+    Public Function GetTitleBounds() As Rectangle
+        Return _titleBounds
     End Function
 
     ''' <summary>

@@ -330,28 +330,28 @@ Public Class ThemedForm
     End Sub
     Public Overrides Sub PaintFrame(e As FlatPaintEventArgs)
         e.GetGraphics().Clear(ThemeColors.NightBlack())
-        GradientPainter.FillGradientRectangle(e.GetGraphics(), e.GetContentBounds(), ThemeColors.Midnight(), ThemeColors.NightBlack(), 45.0F, True)
-        If e.IsHot() Then
-            e.GetGraphics().DrawIcon(GetSmallIcon(), e.GetFocusBounds())
+        GradientPainter.FillGradientRectangle(e.GetGraphics(), e.GetCaptionBounds(), ThemeColors.Midnight(), ThemeColors.NightBlack(), 45.0F, True)
+        If e.ShowsIcon() Then
+            e.GetGraphics().DrawIcon(GetSmallIcon(), e.GetIconBounds())
         End If
-        TextRenderer.DrawText(e.GetGraphics(), Text, Font, e.GetBackgroundBounds(), ThemeColors.OffWhite(), e.GetTextFormat())
-        ' IsChecked governs the maximize and minimize boxes together, and IsPressed governs the
-        ' close box. Hover and pressed fills are painted before the glyphs so the glyphs stay on
-        ' top.
-        If e.IsChecked() Then
+        TextRenderer.DrawText(e.GetGraphics(), Text, Font, e.GetTitleBounds(), ThemeColors.OffWhite(), e.GetTextFormat())
+        ' ShowsMinMaxButtons governs the maximize and minimize boxes together, and ShowsControlBox
+        ' governs the close box. Hover and pressed fills are painted before the glyphs so the
+        ' glyphs stay on top.
+        If e.ShowsMinMaxButtons() Then
             If MaximizeBox Then
-                Select Case e.GetFaceState()
+                Select Case e.GetMaximizeState()
                     Case ItemState.Pressed
-                        e.GetGraphics().FillRectangle(BrushPalette.GetBrush09(), e.GetTextBounds())
+                        e.GetGraphics().FillRectangle(BrushPalette.GetBrush09(), e.GetMaximizeBounds())
                     Case ItemState.Hover
-                        e.GetGraphics().FillRectangle(BrushPalette.GetBrush08(), e.GetTextBounds())
+                        e.GetGraphics().FillRectangle(BrushPalette.GetBrush08(), e.GetMaximizeBounds())
                 End Select
             End If
             Dim directionType As CaptionGlyph = CaptionGlyph.Maximize
             If WindowState = FormWindowState.Maximized Then
                 directionType = CaptionGlyph.Restore
             End If
-            Dim rectMaximize As Rectangle = e.GetTextBounds()
+            Dim rectMaximize As Rectangle = e.GetMaximizeBounds()
             ' Shrinking by 9 on each side leaves the glyph a box 18 pixels smaller than its
             ' button. A 35-wide button gives a 17-wide glyph area.
             rectMaximize.Inflate(-9, -9)
@@ -361,17 +361,17 @@ Public Class ThemedForm
                 IconPainter.DrawCaptionGlyph(e.GetGraphics(), rectMaximize, directionType, ThemeColors.NavyDark())
             End If
             If MinimizeBox Then
-                Select Case e.GetBorderState()
+                Select Case e.GetMinimizeState()
                     Case ItemState.Pressed
-                        e.GetGraphics().FillRectangle(BrushPalette.GetBrush09(), e.GetImageBounds())
+                        e.GetGraphics().FillRectangle(BrushPalette.GetBrush09(), e.GetMinimizeBounds())
                     Case ItemState.Hover
-                        e.GetGraphics().FillRectangle(BrushPalette.GetBrush08(), e.GetImageBounds())
+                        e.GetGraphics().FillRectangle(BrushPalette.GetBrush08(), e.GetMinimizeBounds())
                 End Select
             End If
-            Dim rectMinimize As Rectangle = e.GetImageBounds()
+            Dim rectMinimize As Rectangle = e.GetMinimizeBounds()
             rectMinimize.Inflate(-9, -9)
             If MinimizeBox Then
-                If e.GetBorderState() = ItemState.Normal Then
+                If e.GetMinimizeState() = ItemState.Normal Then
                     IconPainter.DrawCaptionGlyph(e.GetGraphics(), rectMinimize, CaptionGlyph.Minimize, ThemeColors.OffWhite())
                 Else
                     IconPainter.DrawCaptionGlyph(e.GetGraphics(), rectMinimize, CaptionGlyph.Minimize, ThemeColors.OffWhite())
@@ -380,16 +380,16 @@ Public Class ThemedForm
                 IconPainter.DrawCaptionGlyph(e.GetGraphics(), rectMinimize, CaptionGlyph.Minimize, ThemeColors.NavyDark())
             End If
         End If
-        If e.IsPressed() Then
-            Select Case e.GetBodyState()
+        If e.ShowsControlBox() Then
+            Select Case e.GetCloseState()
                 Case ItemState.Pressed
-                    e.GetGraphics().FillRectangle(BrushPalette.GetBrush20(), e.GetGlyphBounds())
+                    e.GetGraphics().FillRectangle(BrushPalette.GetBrush20(), e.GetCloseBounds())
                 Case ItemState.Hover
-                    e.GetGraphics().FillRectangle(BrushPalette.GetBrush21(), e.GetGlyphBounds())
+                    e.GetGraphics().FillRectangle(BrushPalette.GetBrush21(), e.GetCloseBounds())
             End Select
-            Dim rectClose As Rectangle = e.GetGlyphBounds()
+            Dim rectClose As Rectangle = e.GetCloseBounds()
             rectClose.Inflate(-9, -9)
-            If e.GetBodyState() = ItemState.Normal Then
+            If e.GetCloseState() = ItemState.Normal Then
                 IconPainter.DrawCaptionGlyph(e.GetGraphics(), rectClose, CaptionGlyph.Close, ThemeColors.OffWhite())
             Else
                 IconPainter.DrawCaptionGlyph(e.GetGraphics(), rectClose, CaptionGlyph.Close, ThemeColors.White())
