@@ -107,10 +107,10 @@ Friend NotInheritable Class CaptionLayout
         ' The handler may replace any of the bounds. All five are read back from the args, so its
         ' values win.
         Me._handler.Invoke(layoutArgs)
-        Me._closeBounds = layoutArgs.GripBounds()
-        Me._maximizeBounds = layoutArgs.OverflowBounds()
-        Me._minimizeBounds = layoutArgs.ArrowBounds()
-        Me._iconBounds = layoutArgs.SeparatorBounds()
+        Me._closeBounds = layoutArgs.CloseBounds()
+        Me._maximizeBounds = layoutArgs.MaximizeBounds()
+        Me._minimizeBounds = layoutArgs.MinimizeBounds()
+        Me._iconBounds = layoutArgs.IconBounds()
         Me._titleBounds = layoutArgs.TextBounds()
 
         If Me._titleBounds.X <> -32768 Then

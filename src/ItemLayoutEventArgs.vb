@@ -1,7 +1,7 @@
 Imports System.ComponentModel
 
 ''' <summary>
-'''  Provides the layout areas of a menu item.
+'''  Provides the layout areas of a form's caption.
 ''' </summary>
 <EditorBrowsable(EditorBrowsableState.Advanced)>
 Public NotInheritable Class ItemLayoutEventArgs
@@ -9,15 +9,15 @@ Public NotInheritable Class ItemLayoutEventArgs
 
 #Region "Instance Fields"
     ''' <summary>
-    ''' Item index and content bounds are set only in the constructor. The other five rectangles
+    ''' Border width and caption bounds are set only in the constructor. The other five rectangles
     ''' have setters, so a layout step can adjust them afterwards.
     ''' </summary>
-    Private _itemIndex As Integer
-    Private _contentBounds As Rectangle
-    Private _gripBounds As Rectangle
-    Private _overflowBounds As Rectangle
-    Private _arrowBounds As Rectangle
-    Private _separatorBounds As Rectangle
+    Private _borderWidth As Integer
+    Private _captionBounds As Rectangle
+    Private _closeBounds As Rectangle
+    Private _maximizeBounds As Rectangle
+    Private _minimizeBounds As Rectangle
+    Private _iconBounds As Rectangle
     Private _textBounds As Rectangle
 #End Region
 
@@ -25,107 +25,107 @@ Public NotInheritable Class ItemLayoutEventArgs
     ''' <summary>
     ''' Initializes a new instance of the ItemLayoutEventArgs class.
     ''' </summary>
-    Public Sub New(ByVal itemIndex As Integer,
-                   ByVal contentBounds As Rectangle,
-                   ByVal gripBounds As Rectangle,
-                   ByVal overflowBounds As Rectangle,
-                   ByVal arrowBounds As Rectangle,
-                   ByVal separatorBounds As Rectangle,
+    Public Sub New(ByVal borderWidth As Integer,
+                   ByVal captionBounds As Rectangle,
+                   ByVal closeBounds As Rectangle,
+                   ByVal maximizeBounds As Rectangle,
+                   ByVal minimizeBounds As Rectangle,
+                   ByVal iconBounds As Rectangle,
                    ByVal textBounds As Rectangle)
         ' Rectangle is a structure, so every value is copied here. Later changes to the caller's
         ' rectangles do not affect this instance.
-        _itemIndex = itemIndex
-        _contentBounds = contentBounds
-        _gripBounds = gripBounds
-        _overflowBounds = overflowBounds
-        _arrowBounds = arrowBounds
-        _separatorBounds = separatorBounds
+        _borderWidth = borderWidth
+        _captionBounds = captionBounds
+        _closeBounds = closeBounds
+        _maximizeBounds = maximizeBounds
+        _minimizeBounds = minimizeBounds
+        _iconBounds = iconBounds
         _textBounds = textBounds
     End Sub
 
     ''' <summary>
-    ''' Gets the index of the item.
+    ''' Gets the width of the window frame.
     ''' </summary>
-    Public Function ItemIndex() As Integer
-        ' Getters are methods, and setters are Sub overloads of the same name. GripBounds() reads
-        ' a value, and GripBounds(value) writes one.
-        Return _itemIndex
+    Public Function BorderWidth() As Integer
+        ' Getters are methods, and setters are Sub overloads of the same name. CloseBounds() reads
+        ' a value, and CloseBounds(value) writes one.
+        Return _borderWidth
     End Function
 
     ''' <summary>
-    ''' Gets the rectangle representing the space covered by the item.
+    ''' Gets the rectangle representing the space covered by the caption.
     ''' </summary>
-    Public Function ContentBounds() As Rectangle
+    Public Function CaptionBounds() As Rectangle
         ' The returned Rectangle is a copy, so changing its fields does not change the stored
-        ' bounds. A setter call is needed for that, and content bounds have no setter.
-        Return _contentBounds
+        ' bounds. A setter call is needed for that, and caption bounds have no setter.
+        Return _captionBounds
     End Function
 
     ''' <summary>
-    ''' Gets the grip rectangle.
+    ''' Gets the close button rectangle.
     ''' </summary>
-    Public Function GripBounds() As Rectangle
-        Return _gripBounds
+    Public Function CloseBounds() As Rectangle
+        Return _closeBounds
     End Function
 
     ''' <summary>
-    ''' Sets the grip rectangle.
+    ''' Sets the close button rectangle.
     ''' </summary>
-    Public Sub GripBounds(ByVal value As Rectangle)
-        _gripBounds = value
+    Public Sub CloseBounds(ByVal value As Rectangle)
+        _closeBounds = value
     End Sub
 
     ''' <summary>
-    ''' Gets the overflow rectangle.
+    ''' Gets the maximize button rectangle.
     ''' </summary>
-    Public Function OverflowBounds() As Rectangle
-        Return _overflowBounds
+    Public Function MaximizeBounds() As Rectangle
+        Return _maximizeBounds
     End Function
 
     ''' <summary>
-    ''' Sets the overflow rectangle.
+    ''' Sets the maximize button rectangle.
     ''' </summary>
-    Public Sub OverflowBounds(ByVal value As Rectangle)
-        _overflowBounds = value
+    Public Sub MaximizeBounds(ByVal value As Rectangle)
+        _maximizeBounds = value
     End Sub
 
     ''' <summary>
-    ''' Gets the arrow rectangle.
+    ''' Gets the minimize button rectangle.
     ''' </summary>
-    Public Function ArrowBounds() As Rectangle
-        Return _arrowBounds
+    Public Function MinimizeBounds() As Rectangle
+        Return _minimizeBounds
     End Function
 
     ''' <summary>
-    ''' Sets the arrow rectangle.
+    ''' Sets the minimize button rectangle.
     ''' </summary>
-    Public Sub ArrowBounds(ByVal value As Rectangle)
-        _arrowBounds = value
+    Public Sub MinimizeBounds(ByVal value As Rectangle)
+        _minimizeBounds = value
     End Sub
 
     ''' <summary>
-    ''' Gets the separator rectangle.
+    ''' Gets the icon rectangle.
     ''' </summary>
-    Public Function SeparatorBounds() As Rectangle
-        Return _separatorBounds
+    Public Function IconBounds() As Rectangle
+        Return _iconBounds
     End Function
 
     ''' <summary>
-    ''' Sets the separator rectangle.
+    ''' Sets the icon rectangle.
     ''' </summary>
-    Public Sub SeparatorBounds(ByVal value As Rectangle)
-        _separatorBounds = value
+    Public Sub IconBounds(ByVal value As Rectangle)
+        _iconBounds = value
     End Sub
 
     ''' <summary>
-    ''' Gets the text rectangle.
+    ''' Gets the title text rectangle.
     ''' </summary>
     Public Function TextBounds() As Rectangle
         Return _textBounds
     End Function
 
     ''' <summary>
-    ''' Sets the text rectangle.
+    ''' Sets the title text rectangle.
     ''' </summary>
     Public Sub TextBounds(ByVal value As Rectangle)
         _textBounds = value

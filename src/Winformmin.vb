@@ -416,34 +416,33 @@ Public Class ThemedForm
         End If
     End Sub
     Public Overrides Sub PaintNonClient(e As ItemLayoutEventArgs)
-        Dim dy As Integer = e.SeparatorBounds.Y - e.ItemIndex
-        Dim rectButton As Rectangle = e.SeparatorBounds
-        Dim dx As Integer = rectButton.X - e.ItemIndex
-        Dim rectForm As Rectangle = e.SeparatorBounds
-        ' The separator rectangle is moved so that its top-left lands at (ItemIndex, ItemIndex).
+        Dim dy As Integer = e.IconBounds.Y - e.BorderWidth
+        Dim dx As Integer = e.IconBounds.X - e.BorderWidth
+        Dim rectIcon As Rectangle = e.IconBounds
+        ' The icon rectangle is moved so that its top-left lands at (BorderWidth, BorderWidth).
         ' The text rectangle is then lifted by the same dy so the two stay aligned.
-        rectForm.Offset(-dx, -dy)
+        rectIcon.Offset(-dx, -dy)
         Dim rectText As Rectangle = e.TextBounds
         rectText.Y = rectText.Y - dy
-        Dim rectClose As Rectangle = e.GripBounds
+        Dim rectClose As Rectangle = e.CloseBounds
         rectClose.Width = 35
         ' Y is always 0, because the height set here equals the sum halved in the next line. For
         ' example, (30 + 1) \ 2 - 31 \ 2 = 0.
-        rectClose.Height = e.ContentBounds.Height + e.ItemIndex
-        rectClose.Y = (e.ContentBounds.Height + e.ItemIndex) \ 2 - rectClose.Height \ 2
-        ' The close box is 35 wide and sits against the right edge, shifted by ItemIndex. Maximize
-        ' and minimize each step one width further left. With Right = 800 and ItemIndex = 1, their
+        rectClose.Height = e.CaptionBounds.Height + e.BorderWidth
+        rectClose.Y = (e.CaptionBounds.Height + e.BorderWidth) \ 2 - rectClose.Height \ 2
+        ' The close box is 35 wide and sits against the right edge, shifted by BorderWidth. Maximize
+        ' and minimize each step one width further left. With Right = 800 and BorderWidth = 1, their
         ' X values are 766, 731 and 696.
-        rectClose.X = e.ContentBounds.Right - rectClose.Width + e.ItemIndex
+        rectClose.X = e.CaptionBounds.Right - rectClose.Width + e.BorderWidth
         Dim rectMaximize As Rectangle = rectClose
         rectMaximize.X -= rectClose.Width
         Dim rectMinimize As Rectangle = rectMaximize
         rectMinimize.X -= rectMaximize.Width
-        e.SeparatorBounds(rectForm)
+        e.IconBounds(rectIcon)
         e.TextBounds(rectText)
-        e.GripBounds(rectClose)
-        e.OverflowBounds(rectMaximize)
-        e.ArrowBounds(rectMinimize)
+        e.CloseBounds(rectClose)
+        e.MaximizeBounds(rectMaximize)
+        e.MinimizeBounds(rectMinimize)
     End Sub
 End Class
 

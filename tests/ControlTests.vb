@@ -52,7 +52,7 @@ Public Class ControlTests
 
     ''' <summary>
     ''' Close, maximize and minimize are 35 wide and step left from the caption's right edge; the
-    ''' icon moves to (ItemIndex, ItemIndex).
+    ''' icon moves to (BorderWidth, BorderWidth).
     ''' </summary>
     <Fact>
     Public Sub ThemedFormLaysCaptionButtonsOutFromTheRight()
@@ -60,10 +60,10 @@ Public Class ControlTests
             Dim layout As New ItemLayoutEventArgs(1, New Rectangle(0, 0, 800, 30), Rectangle.Empty, Rectangle.Empty, Rectangle.Empty, New Rectangle(5, 8, 16, 16), New Rectangle(30, 9, 60, 14))
             form.PaintNonClient(layout)
 
-            Assert.Equal(New Rectangle(766, 0, 35, 31), layout.GripBounds())
-            Assert.Equal(New Rectangle(731, 0, 35, 31), layout.OverflowBounds())
-            Assert.Equal(New Rectangle(696, 0, 35, 31), layout.ArrowBounds())
-            Assert.Equal(New Rectangle(1, 1, 16, 16), layout.SeparatorBounds())
+            Assert.Equal(New Rectangle(766, 0, 35, 31), layout.CloseBounds())
+            Assert.Equal(New Rectangle(731, 0, 35, 31), layout.MaximizeBounds())
+            Assert.Equal(New Rectangle(696, 0, 35, 31), layout.MinimizeBounds())
+            Assert.Equal(New Rectangle(1, 1, 16, 16), layout.IconBounds())
             Assert.Equal(New Rectangle(30, 2, 60, 14), layout.TextBounds())
         End Using
     End Sub
