@@ -4,8 +4,8 @@
 Friend NotInheritable Class CaptionLayout
     Private _form As Form
     Private _handler As ActionHandler
-    Private _padding As Integer
-    Private _textBounds As Rectangle
+    Private _borderWidth As Integer
+    Private _clientBounds As Rectangle
     Private _captionBounds As Rectangle
     Private _closeBounds As Rectangle
     Private _maximizeBounds As Rectangle
@@ -18,16 +18,16 @@ Friend NotInheritable Class CaptionLayout
         Me._handler = handler
     End Sub
 
-    Public Function Padding() As Integer
-        Return Me._padding
+    Public Function BorderWidth() As Integer
+        Return Me._borderWidth
     End Function
 
     Public Function CaptionBounds() As Rectangle
         Return Me._captionBounds
     End Function
 
-    Public Function TextBounds() As Rectangle
-        Return Me._textBounds
+    Public Function ClientBounds() As Rectangle
+        Return Me._clientBounds
     End Function
 
     Public Function CloseBounds() As Rectangle
@@ -77,13 +77,13 @@ Friend NotInheritable Class CaptionLayout
         windowRect = New NativeMethods.NativeRect()
         NativeMethods.GetWindowRect(Me._form.Handle, windowRect)
 
-        ' Half of the frame width. Example: window 816 wide and client 800 wide gives padding 8.
-        Me._padding = (windowRect.Right - windowRect.Left - clientRect.Right) \ 2
-        ' Example: window 639 high, client 600 high and padding 8 gives a title height of 31.
-        titleHeight = windowRect.Bottom - windowRect.Top - clientRect.Bottom - Me._padding
+        ' Half of the frame width. Example: window 816 wide and client 800 wide gives 8.
+        Me._borderWidth = (windowRect.Right - windowRect.Left - clientRect.Right) \ 2
+        ' Example: window 639 high, client 600 high and border width 8 gives a title height of 31.
+        titleHeight = windowRect.Bottom - windowRect.Top - clientRect.Bottom - Me._borderWidth
 
-        Me._captionBounds = New Rectangle(Me._padding, Me._padding, Me._form.Width - Me._padding * 2, titleHeight - Me._padding)
-        Me._textBounds = New Rectangle(Me._padding, titleHeight, Me._form.ClientSize.Width, Me._form.ClientSize.Height)
+        Me._captionBounds = New Rectangle(Me._borderWidth, Me._borderWidth, Me._form.Width - Me._borderWidth * 2, titleHeight - Me._borderWidth)
+        Me._clientBounds = New Rectangle(Me._borderWidth, titleHeight, Me._form.ClientSize.Width, Me._form.ClientSize.Height)
 
         ' Caption buttons, from right to left.
         Dim buttonSize As New Size(Me._captionBounds.Height - 4, Me._captionBounds.Height - 6)
@@ -103,7 +103,7 @@ Friend NotInheritable Class CaptionLayout
         ' title.
         Me._titleBounds = New Rectangle(-32768, Me._captionBounds.Y + (Me._captionBounds.Height \ 2 - textSize.Height \ 2), textSize.Width, textSize.Height)
 
-        layoutArgs = New ItemLayoutEventArgs(Me._padding, Me._captionBounds, Me._closeBounds, Me._maximizeBounds, Me._minimizeBounds, Me._iconBounds, Me._titleBounds)
+        layoutArgs = New ItemLayoutEventArgs(Me._borderWidth, Me._captionBounds, Me._closeBounds, Me._maximizeBounds, Me._minimizeBounds, Me._iconBounds, Me._titleBounds)
         ' The handler may replace any of the bounds. All five are read back from the args, so its
         ' values win.
         Me._handler.Invoke(layoutArgs)

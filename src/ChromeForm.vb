@@ -287,13 +287,13 @@ Public MustInherit Class ChromeForm
     Private Sub DrawControlBox()
         Dim captionRect As Rectangle = _sizingFrameStates.CaptionBounds()
 
-        ' With the border enabled, the caption area is widened by Padding on the left, right and
-        ' top, but not the bottom. Padding 4 and caption (4,4,200,30) give (0,0,208,34).
+        ' With the border enabled, the caption area is widened by BorderWidth on the left, right
+        ' and top, but not the bottom. BorderWidth 4 and caption (4,4,200,30) give (0,0,208,34).
         If _drawBorder Then
-            captionRect.Y -= _sizingFrameStates.Padding()
-            captionRect.X -= _sizingFrameStates.Padding()
-            captionRect.Width += _sizingFrameStates.Padding() * 2
-            captionRect.Height += _sizingFrameStates.Padding()
+            captionRect.Y -= _sizingFrameStates.BorderWidth()
+            captionRect.X -= _sizingFrameStates.BorderWidth()
+            captionRect.Width += _sizingFrameStates.BorderWidth() * 2
+            captionRect.Height += _sizingFrameStates.BorderWidth()
         End If
 
         ' The window DC covers the non-client area. It is released only after the buffer has been
@@ -307,7 +307,7 @@ Public MustInherit Class ChromeForm
 
         g.SetClip(captionRect)
 
-        Dim target As New FlatPaintEventArgs(g, closeState, maximizeState, minimizeState, _sizingFrameStates.ShowsIcon(), _sizingFrameStates.ShowsControlBox(), _sizingFrameStates.ShowsMinMaxButtons(), _sizingFrameStates.Padding(), captionRect, _sizingFrameStates.CloseBounds(), _sizingFrameStates.MaximizeBounds(), _sizingFrameStates.MinimizeBounds(), _sizingFrameStates.IconBounds(), _sizingFrameStates.TitleBounds())
+        Dim target As New FlatPaintEventArgs(g, closeState, maximizeState, minimizeState, _sizingFrameStates.ShowsIcon(), _sizingFrameStates.ShowsControlBox(), _sizingFrameStates.ShowsMinMaxButtons(), _sizingFrameStates.BorderWidth(), captionRect, _sizingFrameStates.CloseBounds(), _sizingFrameStates.MaximizeBounds(), _sizingFrameStates.MinimizeBounds(), _sizingFrameStates.IconBounds(), _sizingFrameStates.TitleBounds())
         PaintFrame(target)
 
         buffer.Render()
@@ -323,7 +323,7 @@ Public MustInherit Class ChromeForm
             Dim g As Graphics = Graphics.FromHdc(hdc)
             Dim bounds As Rectangle = New Rectangle(0, 0, Width, Height)
             Dim innerBounds As Rectangle = bounds
-            innerBounds.Inflate(-_sizingFrameStates.Padding(), -_sizingFrameStates.Padding())
+            innerBounds.Inflate(-_sizingFrameStates.BorderWidth(), -_sizingFrameStates.BorderWidth())
             g.ExcludeClip(innerBounds)
 
             If _drawBorder Then
@@ -331,7 +331,7 @@ Public MustInherit Class ChromeForm
                 g.ExcludeClip(New Rectangle(0, 0, Width, captionBounds.Bottom))
             End If
 
-            Dim target As New GroupPaintEventArgs(g, bounds, innerBounds, _sizingFrameStates.Padding())
+            Dim target As New GroupPaintEventArgs(g, bounds, innerBounds, _sizingFrameStates.BorderWidth())
             PaintArea(target)
             g.Dispose()
             NativeMethods.ReleaseDC(Handle, hdc)
@@ -339,14 +339,14 @@ Public MustInherit Class ChromeForm
         End If
 
         Dim inner As Rectangle = New Rectangle(0, 0, Width, Height)
-        inner.Inflate(-_sizingFrameStates.Padding(), -_sizingFrameStates.Padding())
+        inner.Inflate(-_sizingFrameStates.BorderWidth(), -_sizingFrameStates.BorderWidth())
 
-        ' Four edge strips, each Padding thick. Example: Height 300 and Padding 4 put the bottom
-        ' strip at y 296 and give the side strips y 4 and height 292.
-        Dim topEdge As New Rectangle(0, 0, Width, _sizingFrameStates.Padding())
-        Dim bottomEdge As New Rectangle(0, Height - _sizingFrameStates.Padding(), Width, _sizingFrameStates.Padding())
-        Dim leftEdge As New Rectangle(0, topEdge.Bottom, _sizingFrameStates.Padding(), Height - _sizingFrameStates.Padding() - _sizingFrameStates.Padding())
-        Dim rightEdge As New Rectangle(Width - _sizingFrameStates.Padding(), topEdge.Bottom, _sizingFrameStates.Padding(), Height - _sizingFrameStates.Padding() - _sizingFrameStates.Padding())
+        ' Four edge strips, each BorderWidth thick. Example: Height 300 and BorderWidth 4 put the
+        ' bottom strip at y 296 and give the side strips y 4 and height 292.
+        Dim topEdge As New Rectangle(0, 0, Width, _sizingFrameStates.BorderWidth())
+        Dim bottomEdge As New Rectangle(0, Height - _sizingFrameStates.BorderWidth(), Width, _sizingFrameStates.BorderWidth())
+        Dim leftEdge As New Rectangle(0, topEdge.Bottom, _sizingFrameStates.BorderWidth(), Height - _sizingFrameStates.BorderWidth() - _sizingFrameStates.BorderWidth())
+        Dim rightEdge As New Rectangle(Width - _sizingFrameStates.BorderWidth(), topEdge.Bottom, _sizingFrameStates.BorderWidth(), Height - _sizingFrameStates.BorderWidth() - _sizingFrameStates.BorderWidth())
 
         ' With the border on, the top strip is left to DrawControlBox and the side strips start at
         ' the caption's bottom.
@@ -381,7 +381,7 @@ Public MustInherit Class ChromeForm
         Dim g As Graphics = buffer.Graphics
         g.SetClip(bounds)
 
-        Dim target As New GroupPaintEventArgs(g, bounds, innerBounds, _sizingFrameStates.Padding())
+        Dim target As New GroupPaintEventArgs(g, bounds, innerBounds, _sizingFrameStates.BorderWidth())
         PaintArea(target)
 
         buffer.Render()

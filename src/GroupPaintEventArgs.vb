@@ -11,13 +11,13 @@ Public NotInheritable Class GroupPaintEventArgs
     Private _graphics As Graphics
     Private _bounds As Rectangle
     Private _innerBounds As Rectangle
-    Private _padding As Integer
+    Private _borderWidth As Integer
 
-    Public Sub New(ByVal g As Graphics, ByVal bounds As Rectangle, ByVal innerBounds As Rectangle, ByVal padding As Integer)
+    Public Sub New(ByVal g As Graphics, ByVal bounds As Rectangle, ByVal innerBounds As Rectangle, ByVal borderWidth As Integer)
         _graphics = g
         _bounds = bounds
         _innerBounds = innerBounds
-        _padding = padding
+        _borderWidth = borderWidth
     End Sub
 
     Public Function GetGraphics() As Graphics
