@@ -8,12 +8,12 @@ Imports System.Runtime.InteropServices
 Public MustInherit Class ChromeForm
     Inherits Form
 
-    Private _sizingFrameStates As CaptionLayout
-    Private _mouseOnControlBox As Boolean
-    Private _isMaximized As Boolean
+    Private _captionLayout As CaptionLayout
+    Private _pressedOnControlBox As Boolean
+    Private _mouseLeaveTracked As Boolean
     Private _hoverState As CaptionButton
-    Private _drawBorder As Boolean
-    Private _isActivated As Boolean
+    Private _frameEnabled As Boolean
+    Private _customFrameActive As Boolean
     Private _smallIcon As Icon
     Private _inResize As Boolean
 
@@ -22,23 +22,23 @@ Public MustInherit Class ChromeForm
     Public MustOverride Sub PaintArea(ByVal e As GroupPaintEventArgs)
 
     Public Sub New()
-        ' The frame is repainted explicitly through UpdateAllStates, so automatic full redraw on
+        ' The frame is repainted explicitly through RedrawFrame, so automatic full redraw on
         ' resize is turned off.
         ResizeRedraw = False
-        _sizingFrameStates = New CaptionLayout(Me, New ActionHandler(AddressOf PaintNonClient))
+        _captionLayout = New CaptionLayout(Me, New ActionHandler(AddressOf PaintNonClient))
         ' Cached at the system small-icon size. SetIcon rebuilds it, so the form icon must be
         ' changed through SetIcon to keep the two in sync.
         _smallIcon = New Icon(Icon, SystemInformation.SmallIconSize)
     End Sub
 
     Protected Function IsFrameEnabled() As Boolean
-        Return _drawBorder
+        Return _frameEnabled
     End Function
 
     Protected Sub SetFrameEnabled(ByVal value As Boolean)
-        _drawBorder = value
+        _frameEnabled = value
 
-        UpdateAllStates()
+        RedrawFrame()
     End Sub
 
     Protected Function GetSmallIcon() As Icon
@@ -61,7 +61,7 @@ Public MustInherit Class ChromeForm
         ' Custom frame handling is turned on only at run time. In the designer, WndProc always
         ' goes to the base.
         If LicenseManager.UsageMode = LicenseUsageMode.Runtime Then
-            _isActivated = True
+            _customFrameActive = True
 
             NativeMethods.SetWindowTheme(Handle, Nothing, String.Empty)
         End If
@@ -75,21 +75,21 @@ Public MustInherit Class ChromeForm
     End Sub
 
     ''' <summary>
-    ''' Here _isMaximized records that mouse tracking was already requested. It is cleared by
+    ''' _mouseLeaveTracked records that mouse tracking was already requested. It is cleared by
     ''' messages 674 and 675, so tracking is asked for again only after that.
     ''' </summary>
-    Private Sub CalculateSizingFrame()
-        If Not _isMaximized Then
-            Dim position As New NativeMethods.MouseTrackInfo()
-            position.cbSize = Marshal.SizeOf(GetType(NativeMethods.MouseTrackInfo))
-            position.hwndTrack = Handle
-            position.dwFlags = 18
-            _isMaximized = NativeMethods.TrackMouseEvent(position)
+    Private Sub TrackMouseLeave()
+        If Not _mouseLeaveTracked Then
+            Dim trackInfo As New NativeMethods.MouseTrackInfo()
+            trackInfo.cbSize = Marshal.SizeOf(GetType(NativeMethods.MouseTrackInfo))
+            trackInfo.hwndTrack = Handle
+            trackInfo.dwFlags = 18
+            _mouseLeaveTracked = NativeMethods.TrackMouseEvent(trackInfo)
         End If
     End Sub
 
     Protected Overrides Sub WndProc(ByRef m As Message)
-        If Not _isActivated Then
+        If Not _customFrameActive Then
             MyBase.WndProc(m)
             Return
         End If
@@ -98,7 +98,7 @@ Public MustInherit Class ChromeForm
             ' These are answered by repainting the custom frame and are not passed to the base.
             Case 133, 174, 175
 
-                UpdateAllStates()
+                RedrawFrame()
 
                 Return
 
@@ -106,7 +106,7 @@ Public MustInherit Class ChromeForm
 
                 ' The base handles the message first, then the frame is repainted on top.
                 MyBase.WndProc(m)
-                UpdateAllStates()
+                RedrawFrame()
 
                 Return
 
@@ -114,13 +114,13 @@ Public MustInherit Class ChromeForm
 
                 ' Hover and press state are dropped and the frame is repainted, then the message
                 ' still falls through to the base.
-                _isMaximized = False
+                _mouseLeaveTracked = False
                 ResetControlBoxButtonState()
-                UpdateAllStates()
+                RedrawFrame()
 
             Case 160
 
-                CalculateSizingFrame()
+                TrackMouseLeave()
 
             Case 161
 
@@ -128,7 +128,7 @@ Public MustInherit Class ChromeForm
                     ' Marks a press that starts over a caption button, which CloseBoxState and the
                     ' others show as Pressed.
                     Dim mouseLocation As Point = GetMouseCoords(m.LParam)
-                    UpdateControlBoxHoverState(IsMouseOnControlBox(mouseLocation))
+                    UpdateControlBoxPressState(IsMouseOnControlBox(mouseLocation))
                 End If
 
             Case 162
@@ -139,9 +139,9 @@ Public MustInherit Class ChromeForm
                     ResetControlBoxButtonState()
                     Dim mouseLocation As Point = GetMouseCoords(m.LParam)
 
-                    If _sizingFrameStates.CloseBounds().Contains(mouseLocation) Then
+                    If _captionLayout.CloseBounds().Contains(mouseLocation) Then
                         Close()
-                    ElseIf _sizingFrameStates.MaximizeBounds().Contains(mouseLocation) Then
+                    ElseIf _captionLayout.MaximizeBounds().Contains(mouseLocation) Then
                         If MaximizeBox Then
                             If WindowState = FormWindowState.Normal Then
                                 WindowState = FormWindowState.Maximized
@@ -149,7 +149,7 @@ Public MustInherit Class ChromeForm
                                 WindowState = FormWindowState.Normal
                             End If
                         End If
-                    ElseIf _sizingFrameStates.MinimizeBounds().Contains(mouseLocation) AndAlso MinimizeBox Then
+                    ElseIf _captionLayout.MinimizeBounds().Contains(mouseLocation) AndAlso MinimizeBox Then
                         WindowState = FormWindowState.Minimized
                     End If
                 End If
@@ -160,7 +160,7 @@ Public MustInherit Class ChromeForm
                     Dim mouseLocation As Point = GetMouseCoords(m.LParam)
 
                     ' Double-clicking the icon closes the form.
-                    If _sizingFrameStates.IconBounds().Contains(mouseLocation) Then
+                    If _captionLayout.IconBounds().Contains(mouseLocation) Then
                         Close()
                     End If
                 End If
@@ -171,11 +171,11 @@ Public MustInherit Class ChromeForm
                     Dim mouseLocation As Point = GetMouseCoords(m.LParam)
                     Dim mouseIsInControlBox As Boolean = True
 
-                    If _sizingFrameStates.CloseBounds().Contains(mouseLocation) Then
+                    If _captionLayout.CloseBounds().Contains(mouseLocation) Then
                         UpdateHoverState(CaptionButton.Close)
-                    ElseIf _sizingFrameStates.MaximizeBounds().Contains(mouseLocation) Then
+                    ElseIf _captionLayout.MaximizeBounds().Contains(mouseLocation) Then
                         UpdateHoverState(CaptionButton.Maximize)
-                    ElseIf _sizingFrameStates.MinimizeBounds().Contains(mouseLocation) Then
+                    ElseIf _captionLayout.MinimizeBounds().Contains(mouseLocation) Then
                         UpdateHoverState(CaptionButton.Minimize)
                     Else
                         UpdateHoverState(CaptionButton.None)
@@ -209,20 +209,20 @@ Public MustInherit Class ChromeForm
         If _hoverState <> state Then
             _hoverState = state
 
-            UpdateAllStates()
+            RedrawFrame()
         End If
     End Sub
 
-    Private Sub UpdateControlBoxHoverState(ByVal state As Boolean)
-        If _mouseOnControlBox <> state Then
-            _mouseOnControlBox = state
+    Private Sub UpdateControlBoxPressState(ByVal state As Boolean)
+        If _pressedOnControlBox <> state Then
+            _pressedOnControlBox = state
 
-            UpdateAllStates()
+            RedrawFrame()
         End If
     End Sub
 
     Private Sub ResetControlBoxButtonState()
-        _mouseOnControlBox = False
+        _pressedOnControlBox = False
         _hoverState = CaptionButton.None
     End Sub
 
@@ -241,7 +241,7 @@ Public MustInherit Class ChromeForm
     End Function
 
     Private Function IsMouseOnControlBox(ByVal mouseLocation As Point) As Boolean
-        Return _sizingFrameStates.CloseBounds().Contains(mouseLocation) OrElse _sizingFrameStates.MaximizeBounds().Contains(mouseLocation) OrElse _sizingFrameStates.MinimizeBounds().Contains(mouseLocation)
+        Return _captionLayout.CloseBounds().Contains(mouseLocation) OrElse _captionLayout.MaximizeBounds().Contains(mouseLocation) OrElse _captionLayout.MinimizeBounds().Contains(mouseLocation)
     End Function
 
     ''' <summary>
@@ -250,7 +250,7 @@ Public MustInherit Class ChromeForm
     ''' </summary>
     Private Function CloseBoxState() As ItemState
         If _hoverState = CaptionButton.Close Then
-            If _mouseOnControlBox Then
+            If _pressedOnControlBox Then
                 Return ItemState.Pressed
             Else
                 Return ItemState.Hot
@@ -262,7 +262,7 @@ Public MustInherit Class ChromeForm
 
     Private Function MaximizeBoxState() As ItemState
         If _hoverState = CaptionButton.Maximize Then
-            If _mouseOnControlBox Then
+            If _pressedOnControlBox Then
                 Return ItemState.Pressed
             Else
                 Return ItemState.Hot
@@ -274,7 +274,7 @@ Public MustInherit Class ChromeForm
 
     Private Function MinimizeBoxState() As ItemState
         If _hoverState = CaptionButton.Minimize Then
-            If _mouseOnControlBox Then
+            If _pressedOnControlBox Then
                 Return ItemState.Pressed
             Else
                 Return ItemState.Hot
@@ -284,16 +284,16 @@ Public MustInherit Class ChromeForm
         End If
     End Function
 
-    Private Sub DrawControlBox()
-        Dim captionRect As Rectangle = _sizingFrameStates.CaptionBounds()
+    Private Sub DrawCaption()
+        Dim captionRect As Rectangle = _captionLayout.CaptionBounds()
 
         ' With the border enabled, the caption area is widened by BorderWidth on the left, right
         ' and top, but not the bottom. BorderWidth 4 and caption (4,4,200,30) give (0,0,208,34).
-        If _drawBorder Then
-            captionRect.Y -= _sizingFrameStates.BorderWidth()
-            captionRect.X -= _sizingFrameStates.BorderWidth()
-            captionRect.Width += _sizingFrameStates.BorderWidth() * 2
-            captionRect.Height += _sizingFrameStates.BorderWidth()
+        If _frameEnabled Then
+            captionRect.Y -= _captionLayout.BorderWidth()
+            captionRect.X -= _captionLayout.BorderWidth()
+            captionRect.Width += _captionLayout.BorderWidth() * 2
+            captionRect.Height += _captionLayout.BorderWidth()
         End If
 
         ' The window DC covers the non-client area. It is released only after the buffer has been
@@ -307,7 +307,7 @@ Public MustInherit Class ChromeForm
 
         g.SetClip(captionRect)
 
-        Dim target As New FlatPaintEventArgs(g, closeState, maximizeState, minimizeState, _sizingFrameStates.ShowsIcon(), _sizingFrameStates.ShowsControlBox(), _sizingFrameStates.ShowsMinMaxButtons(), _sizingFrameStates.BorderWidth(), captionRect, _sizingFrameStates.CloseBounds(), _sizingFrameStates.MaximizeBounds(), _sizingFrameStates.MinimizeBounds(), _sizingFrameStates.IconBounds(), _sizingFrameStates.TitleBounds())
+        Dim target As New FlatPaintEventArgs(g, closeState, maximizeState, minimizeState, _captionLayout.ShowsIcon(), _captionLayout.ShowsControlBox(), _captionLayout.ShowsMinMaxButtons(), _captionLayout.BorderWidth(), captionRect, _captionLayout.CloseBounds(), _captionLayout.MaximizeBounds(), _captionLayout.MinimizeBounds(), _captionLayout.IconBounds(), _captionLayout.TitleBounds())
         PaintFrame(target)
 
         buffer.Render()
@@ -323,15 +323,15 @@ Public MustInherit Class ChromeForm
             Dim g As Graphics = Graphics.FromHdc(hdc)
             Dim bounds As Rectangle = New Rectangle(0, 0, Width, Height)
             Dim innerBounds As Rectangle = bounds
-            innerBounds.Inflate(-_sizingFrameStates.BorderWidth(), -_sizingFrameStates.BorderWidth())
+            innerBounds.Inflate(-_captionLayout.BorderWidth(), -_captionLayout.BorderWidth())
             g.ExcludeClip(innerBounds)
 
-            If _drawBorder Then
-                Dim captionBounds As Rectangle = _sizingFrameStates.CaptionBounds()
+            If _frameEnabled Then
+                Dim captionBounds As Rectangle = _captionLayout.CaptionBounds()
                 g.ExcludeClip(New Rectangle(0, 0, Width, captionBounds.Bottom))
             End If
 
-            Dim target As New GroupPaintEventArgs(g, bounds, innerBounds, _sizingFrameStates.BorderWidth())
+            Dim target As New GroupPaintEventArgs(g, bounds, innerBounds, _captionLayout.BorderWidth())
             PaintArea(target)
             g.Dispose()
             NativeMethods.ReleaseDC(Handle, hdc)
@@ -339,20 +339,20 @@ Public MustInherit Class ChromeForm
         End If
 
         Dim inner As Rectangle = New Rectangle(0, 0, Width, Height)
-        inner.Inflate(-_sizingFrameStates.BorderWidth(), -_sizingFrameStates.BorderWidth())
+        inner.Inflate(-_captionLayout.BorderWidth(), -_captionLayout.BorderWidth())
 
         ' Four edge strips, each BorderWidth thick. Example: Height 300 and BorderWidth 4 put the
         ' bottom strip at y 296 and give the side strips y 4 and height 292.
-        Dim topEdge As New Rectangle(0, 0, Width, _sizingFrameStates.BorderWidth())
-        Dim bottomEdge As New Rectangle(0, Height - _sizingFrameStates.BorderWidth(), Width, _sizingFrameStates.BorderWidth())
-        Dim leftEdge As New Rectangle(0, topEdge.Bottom, _sizingFrameStates.BorderWidth(), Height - _sizingFrameStates.BorderWidth() - _sizingFrameStates.BorderWidth())
-        Dim rightEdge As New Rectangle(Width - _sizingFrameStates.BorderWidth(), topEdge.Bottom, _sizingFrameStates.BorderWidth(), Height - _sizingFrameStates.BorderWidth() - _sizingFrameStates.BorderWidth())
+        Dim topEdge As New Rectangle(0, 0, Width, _captionLayout.BorderWidth())
+        Dim bottomEdge As New Rectangle(0, Height - _captionLayout.BorderWidth(), Width, _captionLayout.BorderWidth())
+        Dim leftEdge As New Rectangle(0, topEdge.Bottom, _captionLayout.BorderWidth(), Height - _captionLayout.BorderWidth() - _captionLayout.BorderWidth())
+        Dim rightEdge As New Rectangle(Width - _captionLayout.BorderWidth(), topEdge.Bottom, _captionLayout.BorderWidth(), Height - _captionLayout.BorderWidth() - _captionLayout.BorderWidth())
 
-        ' With the border on, the top strip is left to DrawControlBox and the side strips start at
+        ' With the border on, the top strip is left to DrawCaption and the side strips start at
         ' the caption's bottom.
-        If _drawBorder Then
-            leftEdge.Height = bottomEdge.Y - _sizingFrameStates.CaptionBounds().Bottom
-            leftEdge.Y = _sizingFrameStates.CaptionBounds().Bottom
+        If _frameEnabled Then
+            leftEdge.Height = bottomEdge.Y - _captionLayout.CaptionBounds().Bottom
+            leftEdge.Y = _captionLayout.CaptionBounds().Bottom
             rightEdge.Height = leftEdge.Height
             rightEdge.Y = leftEdge.Y
         Else
@@ -364,13 +364,13 @@ Public MustInherit Class ChromeForm
         DrawBorderPart(rightEdge, inner)
     End Sub
 
-    Private Sub UpdateAllStates()
+    Private Sub RedrawFrame()
         ' Layout must be computed before drawing, because both draws read its bounds. Nothing is
         ' drawn before activation or when the form is borderless.
-        If _isActivated AndAlso FormBorderStyle <> FormBorderStyle.None Then
-            _sizingFrameStates.ComputeLayout()
+        If _customFrameActive AndAlso FormBorderStyle <> FormBorderStyle.None Then
+            _captionLayout.ComputeLayout()
             DrawBorder()
-            DrawControlBox()
+            DrawCaption()
         End If
     End Sub
 
@@ -381,7 +381,7 @@ Public MustInherit Class ChromeForm
         Dim g As Graphics = buffer.Graphics
         g.SetClip(bounds)
 
-        Dim target As New GroupPaintEventArgs(g, bounds, innerBounds, _sizingFrameStates.BorderWidth())
+        Dim target As New GroupPaintEventArgs(g, bounds, innerBounds, _captionLayout.BorderWidth())
         PaintArea(target)
 
         buffer.Render()
@@ -391,19 +391,19 @@ Public MustInherit Class ChromeForm
 
     Protected Overrides Sub OnSizeChanged(e As EventArgs)
         MyBase.OnSizeChanged(e)
-        UpdateAllStates()
+        RedrawFrame()
     End Sub
 
     Protected Overrides Sub OnResizeEnd(e As EventArgs)
         MyBase.OnResizeEnd(e)
         _inResize = False
-        UpdateAllStates()
+        RedrawFrame()
     End Sub
 
     Protected Overrides Sub OnResizeBegin(e As EventArgs)
         MyBase.OnResizeBegin(e)
         _inResize = True
-        UpdateAllStates()
+        RedrawFrame()
     End Sub
 
     Protected Overrides Sub OnMove(e As EventArgs)
