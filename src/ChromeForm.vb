@@ -25,7 +25,7 @@ Public MustInherit Class ChromeForm
         ' The frame is repainted explicitly through RedrawFrame, so automatic full redraw on
         ' resize is turned off.
         ResizeRedraw = False
-        _captionLayout = New CaptionLayout(Me, New ActionHandler(AddressOf PaintNonClient))
+        _captionLayout = New CaptionLayout(Me, New ActionHandler(AddressOf LayoutCaption))
         ' Cached at the system small-icon size. SetIcon rebuilds it, so the form icon must be
         ' changed through SetIcon to keep the two in sync.
         _smallIcon = New Icon(Icon, SystemInformation.SmallIconSize)
@@ -67,7 +67,7 @@ Public MustInherit Class ChromeForm
         End If
     End Sub
 
-    Public Overridable Sub PaintNonClient(ByVal e As ItemLayoutEventArgs)
+    Public Overridable Sub LayoutCaption(ByVal e As ItemLayoutEventArgs)
     End Sub
 
     Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)

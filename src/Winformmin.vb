@@ -322,7 +322,7 @@ End Class
 Public Class ThemedForm
     Inherits ChromeForm
     Public Sub New()
-        ' The frame is enabled in the constructor so PaintFrame and PaintNonClient take part from
+        ' The frame is enabled in the constructor so PaintFrame and LayoutCaption take part from
         ' the start.
         SetFrameEnabled(True)
         BackColor = ThemeColors.NightBlack()
@@ -415,7 +415,7 @@ Public Class ThemedForm
             ControlPaint.DrawBorder(e.GetGraphics(), innerRect, ThemeColors.CharcoalDark(), ButtonBorderStyle.Solid)
         End If
     End Sub
-    Public Overrides Sub PaintNonClient(e As ItemLayoutEventArgs)
+    Public Overrides Sub LayoutCaption(e As ItemLayoutEventArgs)
         Dim dy As Integer = e.IconBounds.Y - e.BorderWidth
         Dim dx As Integer = e.IconBounds.X - e.BorderWidth
         Dim rectIcon As Rectangle = e.IconBounds

@@ -58,7 +58,7 @@ Public Class ControlTests
     Public Sub ThemedFormLaysCaptionButtonsOutFromTheRight()
         Using form As New ThemedForm()
             Dim layout As New ItemLayoutEventArgs(1, New Rectangle(0, 0, 800, 30), Rectangle.Empty, Rectangle.Empty, Rectangle.Empty, New Rectangle(5, 8, 16, 16), New Rectangle(30, 9, 60, 14))
-            form.PaintNonClient(layout)
+            form.LayoutCaption(layout)
 
             Assert.Equal(New Rectangle(766, 0, 35, 31), layout.CloseBounds())
             Assert.Equal(New Rectangle(731, 0, 35, 31), layout.MaximizeBounds())
