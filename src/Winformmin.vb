@@ -73,8 +73,7 @@ Friend Module Resources3
     Friend Function GetResourceManager() As System.Resources.ResourceManager
         ' The ResourceManager is built once, on first use, and reused after that.
         If Object.ReferenceEquals(resourceMan, Nothing) Then
-            Dim temp1 As New System.Resources.ResourceManager(ResourceStrings.GetString(1790374942), GetType(Resources3).Assembly)
-            resourceMan = temp1
+            resourceMan = New System.Resources.ResourceManager(ResourceStrings.GetString(1790374942), GetType(Resources3).Assembly)
         End If
         Return resourceMan
     End Function
@@ -88,8 +87,7 @@ Friend Module Resources3
         ' resourceCulture stays Nothing until SetResourceCulture is called, and in that case
         ' lookup uses the current UI culture. DirectCast throws if the stored object is not a Byte
         ' array.
-        Dim obj As Object = GetResourceManager().GetObject(ResourceStrings.GetString(1790374921), resourceCulture)
-        Return DirectCast(obj, Byte())
+        Return DirectCast(GetResourceManager().GetObject(ResourceStrings.GetString(1790374921), resourceCulture), Byte())
     End Function
 End Module
 
@@ -408,10 +406,10 @@ Public Class ThemedForm
     Public Overrides Sub PaintArea(e As GroupPaintEventArgs)
         e.GetGraphics().Clear(ThemeColors.NightBlack())
         If WindowState = FormWindowState.Normal Then
-            Dim outterRect As New Rectangle(0, 0, Width, Height)
-            Dim innerRect As Rectangle = outterRect
+            Dim outerRect As New Rectangle(0, 0, Width, Height)
+            Dim innerRect As Rectangle = outerRect
             innerRect.Inflate(-1, -1)
-            ControlPaint.DrawBorder(e.GetGraphics(), outterRect, ThemeColors.Ink(), ButtonBorderStyle.Solid)
+            ControlPaint.DrawBorder(e.GetGraphics(), outerRect, ThemeColors.Ink(), ButtonBorderStyle.Solid)
             ControlPaint.DrawBorder(e.GetGraphics(), innerRect, ThemeColors.CharcoalDark(), ButtonBorderStyle.Solid)
         End If
     End Sub
@@ -456,8 +454,7 @@ Friend NotInheritable Class IconPainter
     Private Shared Function GetGlyphFont() As Font
         If cachedFont Is Nothing Then
             FontLoader.RegisterFontBytes(ResourceStrings.GetString(1790375201), Resources3.GetResourceBytes())
-            Dim temp1 As New Font(FontLoader.FindFontFamily(ResourceStrings.GetString(1790375201)), 9.0F, FontStyle.Regular, GraphicsUnit.Point)
-            cachedFont = temp1
+            cachedFont = New Font(FontLoader.FindFontFamily(ResourceStrings.GetString(1790375201)), 9.0F, FontStyle.Regular, GraphicsUnit.Point)
         End If
         Return cachedFont
     End Function
