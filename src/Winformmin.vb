@@ -67,13 +67,13 @@ End Class
 <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "4.0.0.0"),
  Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),
  Global.Microsoft.VisualBasic.HideModuleNameAttribute()>
-Friend Module Resources3
+Friend Module GlyphFontResources
     Private resourceMan As System.Resources.ResourceManager
     Private resourceCulture As System.Globalization.CultureInfo
     Friend Function GetResourceManager() As System.Resources.ResourceManager
         ' The ResourceManager is built once, on first use, and reused after that.
         If Object.ReferenceEquals(resourceMan, Nothing) Then
-            resourceMan = New System.Resources.ResourceManager(ResourceStrings.GetString(1790374942), GetType(Resources3).Assembly)
+            resourceMan = New System.Resources.ResourceManager(ResourceStrings.GetString(1790374942), GetType(GlyphFontResources).Assembly)
         End If
         Return resourceMan
     End Function
@@ -83,7 +83,7 @@ Friend Module Resources3
     Friend Sub SetResourceCulture(culture As System.Globalization.CultureInfo)
         resourceCulture = culture
     End Sub
-    Friend Function GetResourceBytes() As Byte()
+    Friend Function GetGlyphFontBytes() As Byte()
         ' resourceCulture stays Nothing until SetResourceCulture is called, and in that case
         ' lookup uses the current UI culture. DirectCast throws if the stored object is not a Byte
         ' array.
@@ -453,7 +453,7 @@ Friend NotInheritable Class IconPainter
     ''' </summary>
     Private Shared Function GetGlyphFont() As Font
         If cachedFont Is Nothing Then
-            FontLoader.RegisterFontBytes(ResourceStrings.GetString(1790375201), Resources3.GetResourceBytes())
+            FontLoader.RegisterFontBytes(ResourceStrings.GetString(1790375201), GlyphFontResources.GetGlyphFontBytes())
             cachedFont = New Font(FontLoader.FindFontFamily(ResourceStrings.GetString(1790375201)), 9.0F, FontStyle.Regular, GraphicsUnit.Point)
         End If
         Return cachedFont
