@@ -259,7 +259,7 @@ Public NotInheritable Class UpdaterForm
         End If
         Try
             _syncingScroll = True
-            Dim firstLine As Integer = Math.Max(0, NativeWindowMessages.QueryWindowValue(LogTextBox.Handle))
+            Dim firstLine As Integer = Math.Max(0, NativeWindowMessages.GetFirstVisibleLine(LogTextBox.Handle))
             ' The line count is the index of the last character's line plus one, and never less
             ' than 1.
             Dim lineCount As Integer = Math.Max(1, LogTextBox.GetLineFromCharIndex(LogTextBox.TextLength) + 1)
@@ -290,9 +290,9 @@ Public NotInheritable Class UpdaterForm
         End If
         Try
             _syncingScroll = True
-            Dim firstLine As Integer = Math.Max(0, NativeWindowMessages.QueryWindowValue(LogTextBox.Handle))
+            Dim firstLine As Integer = Math.Max(0, NativeWindowMessages.GetFirstVisibleLine(LogTextBox.Handle))
             Dim delta As Integer = LogScrollBar.Value - firstLine
-            NativeWindowMessages.PostCommand(LogTextBox.Handle, delta)
+            NativeWindowMessages.ScrollLines(LogTextBox.Handle, delta)
         Finally
             _syncingScroll = False
         End Try

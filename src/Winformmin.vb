@@ -527,13 +527,13 @@ Friend NotInheritable Class NativeWindowMessages
     <DllImport("user32.dll", EntryPoint:="SendMessage", CharSet:=CharSet.Auto)>
     Private Shared Function SendMessage(hWnd As IntPtr, msg As Integer, wParam As IntPtr, lParam As IntPtr) As IntPtr
     End Function
-    Public Shared Function QueryWindowValue(handle As IntPtr) As Integer
+    Public Shared Function GetFirstVisibleLine(handle As IntPtr) As Integer
         Return CInt(SendMessage(handle, 206, IntPtr.Zero, IntPtr.Zero))
     End Function
-    Public Shared Sub PostCommand(handle As IntPtr, value As Integer)
-        ' A zero value sends nothing.
-        If value <> 0 Then
-            SendMessage(handle, 182, IntPtr.Zero, New IntPtr(value))
+    Public Shared Sub ScrollLines(handle As IntPtr, lineCount As Integer)
+        ' A zero line count sends nothing.
+        If lineCount <> 0 Then
+            SendMessage(handle, 182, IntPtr.Zero, New IntPtr(lineCount))
         End If
     End Sub
 End Class
