@@ -606,7 +606,7 @@ Friend NotInheritable Class MouseWheelFilter
         If m.Msg <> 522 Then Return False
         ' The point is read from lParam as two signed 16-bit halves, so coordinates left of or
         ' above the primary screen stay negative instead of wrapping to large positive values.
-        Dim handle As IntPtr = WindowFromPoint(LOWORD(m.LParam))
+        Dim handle As IntPtr = WindowFromPoint(PointFromLParam(m.LParam))
         If handle = IntPtr.Zero Then Return False
         Dim hoveredCtrl As System.Windows.Forms.Control = System.Windows.Forms.Control.FromChildHandle(handle)
         If hoveredCtrl Is Nothing Then Return False
@@ -616,8 +616,8 @@ Friend NotInheritable Class MouseWheelFilter
         If scrollBar.Visible AndAlso scrollBar.Enabled Then
             ' Integer division drops any remainder, so a delta smaller than 120 in size gives zero
             ' and scrolls nothing. For example, 240 gives 2, -120 gives -1 and 60 gives 0.
-            Dim mou As Integer = HIWORD(m.WParam) \ 120
-            If mou <> 0 Then
+            Dim wheelSteps As Integer = SignedHighWord(m.WParam) \ 120
+            If wheelSteps <> 0 Then
                 Dim wheelLines As Integer = System.Windows.Forms.SystemInformation.MouseWheelScrollLines
                 ' SystemInformation.MouseWheelScrollLines reports -1 when the system is set to
                 ' scroll a screen at a time, so one LargeChange stands in for the line count. Any
@@ -627,10 +627,10 @@ Friend NotInheritable Class MouseWheelFilter
                 ElseIf wheelLines <= 0 Then
                     wheelLines = 3
                 End If
-                ' A positive delta lowers Value. For example, mou = 2, wheelLines = 3 and
+                ' A positive delta lowers Value. For example, wheelSteps = 2, wheelLines = 3 and
                 ' SmallChange = 1 subtract 6. Math.Max keeps a zero SmallChange from cancelling
                 ' the step.
-                scrollBar.Value -= mou * wheelLines * Math.Max(1, scrollBar.SmallChange)
+                scrollBar.Value -= wheelSteps * wheelLines * Math.Max(1, scrollBar.SmallChange)
             End If
         End If
         ' True is returned even when the bar is hidden or disabled, so wheel input over the
@@ -651,14 +651,14 @@ Friend NotInheritable Class MouseWheelFilter
         Loop
         Return False
     End Function
-    Private Shared Function HIWORD(n As IntPtr) As Integer
+    Private Shared Function SignedHighWord(n As IntPtr) As Integer
         Dim hi As Integer = CInt((n.ToInt64() >> 16) And &HFFFFL)
         ' The high word holds a signed delta. Values above 32767 are folded back to negatives, so
         ' 0xFF88 becomes -120.
         If hi > Short.MaxValue Then hi -= 65536
         Return hi
     End Function
-    Private Shared Function LOWORD(n As IntPtr) As Point
+    Private Shared Function PointFromLParam(n As IntPtr) As Point
         Dim v As Long = n.ToInt64()
         Dim lo As Integer = CInt(v And &HFFFFL)
         If lo > Short.MaxValue Then lo -= 65536
