@@ -17,7 +17,7 @@ Public NotInheritable Class ScrollBarControl : Inherits Control
     ''' True while the pointer is over the control. It stays True during a drag and selects the
     ''' hover thumb color.
     ''' </summary>
-    Private Convex As Boolean
+    Private isHovered As Boolean
 
     Private isPressed As Boolean
 
@@ -213,7 +213,7 @@ Public NotInheritable Class ScrollBarControl : Inherits Control
         End If
 
         Dim thumbRect As Rectangle = Me.GetThumbRect(trackBounds)
-        Using thumbBrush As New SolidBrush(If(Me.isPressed, Me.GetPressedColor(), If(Me.Convex, Me.GetHoverColor(), Me.GetThumbColor())))
+        Using thumbBrush As New SolidBrush(If(Me.isPressed, Me.GetPressedColor(), If(Me.isHovered, Me.GetHoverColor(), Me.GetThumbColor())))
             ScrollBarControl.RoundRect(e.Graphics, thumbBrush, thumbRect, 6)
         End Using
 
@@ -221,7 +221,7 @@ Public NotInheritable Class ScrollBarControl : Inherits Control
 
     Protected Overrides Sub OnMouseEnter(e As EventArgs)
         MyBase.OnMouseEnter(e)
-        Me.Convex = True
+        Me.isHovered = True
         MyBase.Invalidate()
 
     End Sub
@@ -235,7 +235,7 @@ Public NotInheritable Class ScrollBarControl : Inherits Control
 
         End If
 
-        Me.Convex = False
+        Me.isHovered = False
         MyBase.Invalidate()
 
     End Sub
@@ -320,7 +320,7 @@ Public NotInheritable Class ScrollBarControl : Inherits Control
 
         If Me.isPressed Then
             Me.isPressed = False
-            Me.Convex = MyBase.ClientRectangle.Contains(e.Location)
+            Me.isHovered = MyBase.ClientRectangle.Contains(e.Location)
             MyBase.Capture = False
             MyBase.Invalidate()
 
