@@ -301,12 +301,10 @@ Public NotInheritable Class ScrollBarControl : Inherits Control
         Dim newTop As Integer = Math.Clamp(e.Y - Me.m_dragOffset, trackBounds.Top, trackBounds.Bottom - thumbRect.Height)
 
         Dim offset As Integer = newTop - trackBounds.Top
-        Dim fraction As Double = offset / CDbl(travel)
+        Dim fraction As Double = offset / travel
 
         ' CInt rounds to nearest, with ties to even.
-        Dim newValue As Integer = Me.Minimum + CInt(fraction * range)
-
-        Me.Value = newValue
+        Me.Value = Me.Minimum + CInt(fraction * range)
 
     End Sub
 
@@ -345,8 +343,7 @@ Public NotInheritable Class ScrollBarControl : Inherits Control
 
         ' Integer division means deltas under 120 scroll nothing. Example: Delta 120, 3 lines,
         ' SmallChange 1 gives 3. Wheel up has a positive delta and lowers Value.
-        Dim delta As Integer = (e.Delta \ 120) * lines * Me.SmallChange
-        Me.Value -= delta
+        Me.Value -= (e.Delta \ 120) * lines * Me.SmallChange
 
     End Sub
 
@@ -369,10 +366,10 @@ Public NotInheritable Class ScrollBarControl : Inherits Control
         Dim view As Integer = trackRect.Height
         ' Thumb is proportional to page/(range+page). Example: 196*10/100 gives 20, which the next
         ' line raises to 28.
-        Dim thumbH As Integer = CInt(view * (CDbl(Me.PageStep) / CDbl(range + Me.PageStep)))
+        Dim thumbH As Integer = CInt(view * (Me.PageStep / (range + Me.PageStep)))
         thumbH = Math.Clamp(thumbH, Math.Min(28, view), view)
         Dim usable As Integer = view - thumbH
-        Dim fraction As Double = If(range = 0, 0.0, (Me._value - Me._minimum) / CDbl(range))
+        Dim fraction As Double = If(range = 0, 0.0, (Me._value - Me._minimum) / range)
 
         Dim thumbTop As Integer = trackRect.Top + CInt(usable * fraction)
         Return New Rectangle(trackRect.Left, thumbTop, trackRect.Width, thumbH)
