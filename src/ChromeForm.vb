@@ -193,9 +193,8 @@ Public MustInherit Class ChromeForm
 
                 MyBase.WndProc(m)
 
-                Dim result As Integer = m.Result.ToInt32()
                 ' Base results 3, 8, 9 and 20 are reported as 2.
-                Select Case result
+                Select Case m.Result.ToInt32()
                     Case 3, 8, 9, 20
                         m.Result = New IntPtr(2)
                 End Select
@@ -307,8 +306,7 @@ Public MustInherit Class ChromeForm
 
         g.SetClip(captionRect)
 
-        Dim target As New FlatPaintEventArgs(g, closeState, maximizeState, minimizeState, _captionLayout.ShowsIcon(), _captionLayout.ShowsControlBox(), _captionLayout.ShowsMinMaxButtons(), _captionLayout.BorderWidth(), captionRect, _captionLayout.CloseBounds(), _captionLayout.MaximizeBounds(), _captionLayout.MinimizeBounds(), _captionLayout.IconBounds(), _captionLayout.TitleBounds())
-        PaintFrame(target)
+        PaintFrame(New FlatPaintEventArgs(g, closeState, maximizeState, minimizeState, _captionLayout.ShowsIcon(), _captionLayout.ShowsControlBox(), _captionLayout.ShowsMinMaxButtons(), _captionLayout.BorderWidth(), captionRect, _captionLayout.CloseBounds(), _captionLayout.MaximizeBounds(), _captionLayout.MinimizeBounds(), _captionLayout.IconBounds(), _captionLayout.TitleBounds()))
 
         buffer.Render()
         buffer.Dispose()
@@ -331,8 +329,7 @@ Public MustInherit Class ChromeForm
                 g.ExcludeClip(New Rectangle(0, 0, Width, captionBounds.Bottom))
             End If
 
-            Dim target As New GroupPaintEventArgs(g, bounds, innerBounds, _captionLayout.BorderWidth())
-            PaintArea(target)
+            PaintArea(New GroupPaintEventArgs(g, bounds, innerBounds, _captionLayout.BorderWidth()))
             g.Dispose()
             NativeMethods.ReleaseDC(Handle, hdc)
             Return
@@ -381,8 +378,7 @@ Public MustInherit Class ChromeForm
         Dim g As Graphics = buffer.Graphics
         g.SetClip(bounds)
 
-        Dim target As New GroupPaintEventArgs(g, bounds, innerBounds, _captionLayout.BorderWidth())
-        PaintArea(target)
+        PaintArea(New GroupPaintEventArgs(g, bounds, innerBounds, _captionLayout.BorderWidth()))
 
         buffer.Render()
         buffer.Dispose()
