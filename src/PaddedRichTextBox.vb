@@ -165,16 +165,13 @@ Friend MustInherit Class PaddedRichTextBox
 
     Private Sub DrawBorder(r As Rectangle)
         Dim hdc As IntPtr = NativeMethods.GetWindowDC(Handle)
-        Dim bufferedGraphicsContext = BufferedGraphicsManager.Current
         ' The buffer targets the window DC, so the rectangle is in window coordinates and can
         ' cover the non-client area.
-        Dim bufferedGraphics = bufferedGraphicsContext.Allocate(hdc, r)
+        Dim bufferedGraphics = BufferedGraphicsManager.Current.Allocate(hdc, r)
         Dim eg = bufferedGraphics.Graphics
         eg.SetClip(r)
 
-        Dim e As New GraphicsPaintArgs(eg, r, GetClientRectangle())
-
-        PaintContent(e)
+        PaintContent(New GraphicsPaintArgs(eg, r, GetClientRectangle()))
 
         bufferedGraphics.Render()
         bufferedGraphics.Dispose()

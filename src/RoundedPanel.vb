@@ -7,8 +7,7 @@ Friend NotInheritable Class RoundedPanel
     Public Sub New()
         ForeColor = ThemeColors.SnowWhite()
         BackColor = ThemeColors.DeepNight()
-        Dim newPadding As New System.Windows.Forms.Padding(4, 4, 4, 4)
-        InnerPadding = newPadding
+        InnerPadding = New System.Windows.Forms.Padding(4, 4, 4, 4)
     End Sub
 
     Public Overrides Sub PaintContent(ByVal g As GraphicsPaintArgs)
