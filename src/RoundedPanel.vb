@@ -10,19 +10,19 @@ Friend NotInheritable Class RoundedPanel
         InnerPadding = New System.Windows.Forms.Padding(4, 4, 4, 4)
     End Sub
 
-    Public Overrides Sub PaintContent(ByVal g As GraphicsPaintArgs)
-        g.GetGraphics().Clear(BackColor)
+    Public Overrides Sub PaintContent(ByVal e As GraphicsPaintArgs)
+        e.GetGraphics().Clear(BackColor)
         ' Width - 1 and Height - 1 keep the stroked outline inside the client area.
         Dim path As System.Drawing.Drawing2D.GraphicsPath = RoundedPathFactory.CreateRoundedPath(CType(New Rectangle(0, 0, Width - 1, Height - 1), RectangleF), 1.0F, CornerFlags.All)
-        g.GetGraphics().FillPath(BrushPalette.GetBrush15(), path)
+        e.GetGraphics().FillPath(BrushPalette.GetBrush15(), path)
         ' Antialiasing is turned on after the fill, so it applies only to the outline.
-        g.GetGraphics().SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+        e.GetGraphics().SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
 
         ' The pen depends on focus; the outline is redrawn on each paint.
         If Focused Then
-            g.GetGraphics().DrawPath(PenPalette.GetPen09(), path)
+            e.GetGraphics().DrawPath(PenPalette.GetPen09(), path)
         Else
-            g.GetGraphics().DrawPath(PenPalette.GetPen11(), path)
+            e.GetGraphics().DrawPath(PenPalette.GetPen11(), path)
         End If
 
         path.Dispose()
