@@ -168,10 +168,10 @@ Friend MustInherit Class PaddedRichTextBox
         ' The buffer targets the window DC, so the rectangle is in window coordinates and can
         ' cover the non-client area.
         Dim bufferedGraphics = BufferedGraphicsManager.Current.Allocate(hdc, r)
-        Dim eg = bufferedGraphics.Graphics
-        eg.SetClip(r)
+        Dim g = bufferedGraphics.Graphics
+        g.SetClip(r)
 
-        PaintContent(New GraphicsPaintArgs(eg, r, GetClientRectangle()))
+        PaintContent(New GraphicsPaintArgs(g, r, GetClientRectangle()))
 
         bufferedGraphics.Render()
         bufferedGraphics.Dispose()
