@@ -345,18 +345,18 @@ Public Class ThemedForm
                         e.GetGraphics().FillRectangle(BrushPalette.GetBrush08(), e.GetMaximizeBounds())
                 End Select
             End If
-            Dim directionType As CaptionGlyph = CaptionGlyph.Maximize
+            Dim maximizeGlyph As CaptionGlyph = CaptionGlyph.Maximize
             If WindowState = FormWindowState.Maximized Then
-                directionType = CaptionGlyph.Restore
+                maximizeGlyph = CaptionGlyph.Restore
             End If
             Dim rectMaximize As Rectangle = e.GetMaximizeBounds()
             ' Shrinking by 9 on each side leaves the glyph a box 18 pixels smaller than its
             ' button. A 35-wide button gives a 17-wide glyph area.
             rectMaximize.Inflate(-9, -9)
             If MaximizeBox Then
-                IconPainter.DrawCaptionGlyph(e.GetGraphics(), rectMaximize, directionType, ThemeColors.OffWhite())
+                IconPainter.DrawCaptionGlyph(e.GetGraphics(), rectMaximize, maximizeGlyph, ThemeColors.OffWhite())
             Else
-                IconPainter.DrawCaptionGlyph(e.GetGraphics(), rectMaximize, directionType, ThemeColors.NavyDark())
+                IconPainter.DrawCaptionGlyph(e.GetGraphics(), rectMaximize, maximizeGlyph, ThemeColors.NavyDark())
             End If
             If MinimizeBox Then
                 Select Case e.GetMinimizeState()
