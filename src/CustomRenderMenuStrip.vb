@@ -72,7 +72,7 @@ Friend MustInherit Class CustomRenderMenuStrip
 
 	Public MustOverride Sub PaintToolStripBorder(ByVal e As ToolStripRenderEventArgs)
 
-	Public MustOverride Sub PaintGrip(ByVal e As ToolStripRenderEventArgs)
+	Public MustOverride Sub PaintToolStripGrip(ByVal e As ToolStripRenderEventArgs)
 
 	Public MustOverride Sub PaintItemCheck(ByVal e As ToolStripItemImageRenderEventArgs)
 
@@ -103,7 +103,7 @@ Friend MustInherit Class CustomRenderMenuStrip
 
 	Private Sub OnRenderGripHandler(ByVal sender As Object,
 	  ByVal e As ToolStripRenderEventArgs)
-		PaintGrip(e)
+		PaintToolStripGrip(e)
 	End Sub
 
 	Private Sub OnRenderItemCheckHandler(ByVal sender As Object,

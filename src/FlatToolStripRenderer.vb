@@ -9,7 +9,7 @@ Friend NotInheritable Class FlatToolStripRenderer
         ControlPaint.DrawBorder(e.Graphics, MyBase.ClientRectangle, ThemeColors.Ink(), ButtonBorderStyle.Solid)
     End Sub
 
-    Public Overrides Sub PaintGrip(ByVal e As System.Windows.Forms.ToolStripRenderEventArgs)
+    Public Overrides Sub PaintToolStripGrip(ByVal e As System.Windows.Forms.ToolStripRenderEventArgs)
     End Sub
 
     Public Overrides Sub PaintSeparator(ByVal e As System.Windows.Forms.ToolStripSeparatorRenderEventArgs)
