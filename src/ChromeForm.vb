@@ -245,14 +245,14 @@ Public MustInherit Class ChromeForm
 
     ''' <summary>
     ''' Pressed needs both hover on this button and a press that began on a caption button. Hover
-    ''' alone gives Hot.
+    ''' alone gives Hover.
     ''' </summary>
     Private Function CloseBoxState() As ItemState
         If _hoverState = CaptionButton.Close Then
             If _pressedOnControlBox Then
                 Return ItemState.Pressed
             Else
-                Return ItemState.Hot
+                Return ItemState.Hover
             End If
         Else
             Return ItemState.Normal
@@ -264,7 +264,7 @@ Public MustInherit Class ChromeForm
             If _pressedOnControlBox Then
                 Return ItemState.Pressed
             Else
-                Return ItemState.Hot
+                Return ItemState.Hover
             End If
         Else
             Return ItemState.Normal
@@ -276,7 +276,7 @@ Public MustInherit Class ChromeForm
             If _pressedOnControlBox Then
                 Return ItemState.Pressed
             Else
-                Return ItemState.Hot
+                Return ItemState.Hover
             End If
         Else
             Return ItemState.Normal

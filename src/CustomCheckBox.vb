@@ -259,7 +259,7 @@ Friend MustInherit Class CustomCheckBox
             Return ItemState.Pressed
         End If
         If isHovered Then
-            Return ItemState.Hot
+            Return ItemState.Hover
         End If
         Return ItemState.Normal
     End Function

@@ -1,12 +1,9 @@
 ''' <summary>
-''' Look of a painted part. Hot and Highlighted are other names for Hover: producers report one of
-''' them and painters test Hover, so all three must be the same value.
+''' Look of a painted part.
 ''' </summary>
 Public Enum ItemState
     Normal
     Hover
-    Hot = Hover
-    Highlighted = Hover
     Pressed
 End Enum
 

@@ -400,9 +400,9 @@ Friend MustInherit Class TabItemBase
 		If Not (IsHostItemEnabled()) Then
 			Return ItemState.Normal
 		End If
-		' Checked and pressed look the same. Both map to Highlighted.
+		' Checked and pressed look the same. Both map to Hover.
 		If (_pressed OrElse _checked) Then
-			Return ItemState.Highlighted
+			Return ItemState.Hover
 		End If
 		Return ItemState.Normal
 	End Function

@@ -326,7 +326,7 @@ Friend MustInherit Class ThemedNumericUpDown : Inherits NumericUpDown
 			If (Me._pressed) Then
 				Return ItemState.Pressed
 			End If
-			Return ItemState.Highlighted
+			Return ItemState.Hover
 		Else
 			Return ItemState.Normal
 		End If
@@ -336,7 +336,7 @@ Friend MustInherit Class ThemedNumericUpDown : Inherits NumericUpDown
 			If (Me._pressed) Then
 				Return ItemState.Pressed
 			End If
-			Return ItemState.Highlighted
+			Return ItemState.Hover
 		Else
 			Return ItemState.Normal
 		End If

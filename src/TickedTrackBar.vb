@@ -123,13 +123,13 @@ Friend MustInherit Class TickedTrackBar
 
     Private Function GetTrackBarState() As ItemState
         If _isDragging Then Return ItemState.Pressed
-        If _mouseOverThumb Then Return ItemState.Hot
+        If _mouseOverThumb Then Return ItemState.Hover
         Return ItemState.Normal
     End Function
 
 
     ''' <summary>
-    ''' Hot means over the thumb, not merely over the control. A repaint happens only when that
+    ''' Hover means over the thumb, not merely over the control. A repaint happens only when that
     ''' changes, not on every move.
     ''' </summary>
     Protected Overrides Sub OnMouseMove(ByVal e As MouseEventArgs)

@@ -126,7 +126,7 @@ Friend NotInheritable Class TrackBarPainter
         ' thumb. The colour at any point depends on where the thumb sits.
         If Enabled Then
             Select Case e.State
-                Case ItemState.Hot
+                Case ItemState.Hover
                     GradientPainter.FillGradientRectangle(e.Graphics, ClientRectangle, ThemeColors.BrightBlue, ThemeColors.BlueAccent, 90.0F)
 
                 Case ItemState.Pressed
