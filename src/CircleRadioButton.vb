@@ -15,9 +15,9 @@ Friend NotInheritable Class CircleRadioButton
         e.GetGraphics().Clear(Me.BackColor)
         e.GetGraphics().SmoothingMode = SmoothingMode.AntiAlias
         If Enabled Then
-            e.GetGraphics().FillEllipse(BrushPalette.GetBrush08(), e.GetBounds())
+            e.GetGraphics().FillEllipse(BrushPalette.GetHighlightBrush(), e.GetBounds())
         Else
-            e.GetGraphics().FillEllipse(BrushPalette.GetBrush22(), e.GetBounds())
+            e.GetGraphics().FillEllipse(BrushPalette.GetDisabledBoxBrush(), e.GetBounds())
         End If
         If Enabled Then
             DrawEnabledContent(e)
@@ -27,12 +27,12 @@ Friend NotInheritable Class CircleRadioButton
         If Enabled Then
             ' Only the Normal state gets Pen06. Every other state takes Pen05.
             If e.GetState() = ItemState.Normal Then
-                e.GetGraphics().DrawEllipse(PenPalette.GetPen06(), e.GetBounds())
+                e.GetGraphics().DrawEllipse(PenPalette.GetOutlinePen(), e.GetBounds())
             Else
-                e.GetGraphics().DrawEllipse(PenPalette.GetPen05(), e.GetBounds())
+                e.GetGraphics().DrawEllipse(PenPalette.GetHighlightPen(), e.GetBounds())
             End If
         Else
-            e.GetGraphics().DrawEllipse(PenPalette.GetPen09(), e.GetBounds())
+            e.GetGraphics().DrawEllipse(PenPalette.GetFocusPen(), e.GetBounds())
         End If
     End Sub
 
@@ -55,7 +55,7 @@ Friend NotInheritable Class CircleRadioButton
             ' Shrinks by 3 pixels on every side, so 20x20 bounds give a 14x14 dot set 3 pixels in
             ' from each edge.
             rectangle.Inflate(-3, -3)
-            e.GetGraphics().FillEllipse(BrushPalette.GetBrush05(), rectangle)
+            e.GetGraphics().FillEllipse(BrushPalette.GetCheckMarkBrush(), rectangle)
         End If
         ' The text is laid out in the text bounds, while the image uses the image bounds.
         TextRenderer.DrawText(e.GetGraphics(), Text, Font, e.GetTextBounds(), ForeColor, e.GetFormatFlags())
@@ -76,7 +76,7 @@ Friend NotInheritable Class CircleRadioButton
         If Checked Then
             Dim rectangle As Rectangle = e.GetBounds()
             rectangle.Inflate(-3, -3)
-            e.GetGraphics().FillEllipse(BrushPalette.GetBrush14(), rectangle)
+            e.GetGraphics().FillEllipse(BrushPalette.GetDisabledCheckMarkBrush(), rectangle)
         End If
         ' Disabled text is always NeutralGray, ignoring ForeColor.
         TextRenderer.DrawText(e.GetGraphics(), Text, Font, e.GetTextBounds(), ThemeColors.NeutralGray(), e.GetFormatFlags())

@@ -271,9 +271,9 @@ Friend NotInheritable Class FlatButton
         ' Antialiasing is set only after the fills, so it affects just the border path.
         e.GetGraphics().SmoothingMode = SmoothingMode.AntiAlias
         If Focused Then
-            e.GetGraphics().DrawPath(PenPalette.GetPen09(), borderPath)
+            e.GetGraphics().DrawPath(PenPalette.GetFocusPen(), borderPath)
         Else
-            e.GetGraphics().DrawPath(PenPalette.GetPen11(), borderPath)
+            e.GetGraphics().DrawPath(PenPalette.GetInactivePen(), borderPath)
         End If
         borderPath.Dispose()
     End Sub
@@ -306,9 +306,9 @@ Friend NotInheritable Class FlatButton
     End Sub
     Public Overrides Sub Draw(ByVal e As ComboItemDrawArgs)
         If e.IsSelected() Then
-            e.Graphics().FillRectangle(BrushPalette.GetBrush09(), e.Bounds())
+            e.Graphics().FillRectangle(BrushPalette.GetPressedBrush(), e.Bounds())
         Else
-            e.Graphics().FillRectangle(BrushPalette.GetBrush15(), e.Bounds())
+            e.Graphics().FillRectangle(BrushPalette.GetFieldBrush(), e.Bounds())
         End If
         ' Item text is always OffWhite. Only the background shows the selection.
         TextRenderer.DrawText(e.Graphics(), e.Text(), Font, e.Bounds(), ThemeColors.OffWhite(), e.TextFlags())

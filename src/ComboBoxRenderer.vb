@@ -41,10 +41,10 @@ Friend NotInheritable Class ComboBoxRenderer
 
         ' Highlight is tested first, so a highlighted item never gets the hover fill or border.
         If highlighted Then
-            e.GetGraphics().FillRectangle(BrushPalette.GetBrush08(), itemBounds)
+            e.GetGraphics().FillRectangle(BrushPalette.GetHighlightBrush(), itemBounds)
             ControlPaint.DrawBorder(e.GetGraphics(), itemBounds, ThemeColors.IndigoMuted(), ButtonBorderStyle.Solid)
         ElseIf e.GetState() = ItemState.Hover Then
-            e.GetGraphics().FillRectangle(BrushPalette.GetBrush11(), itemBounds)
+            e.GetGraphics().FillRectangle(BrushPalette.GetMenuItemBrush(), itemBounds)
             ControlPaint.DrawBorder(e.GetGraphics(), itemBounds, ThemeColors.SlateGray(), ButtonBorderStyle.Solid)
         End If
 
@@ -107,12 +107,12 @@ Friend NotInheritable Class ComboBoxRenderer
     ''' </summary>
     Public Overrides Sub PaintSubItem(ByVal e As SubItemPaintArgs)
         If e.GetItem().Selected Then
-            e.GetGraphics().FillRectangle(BrushPalette.GetBrush02(), e.GetBounds())
+            e.GetGraphics().FillRectangle(BrushPalette.GetSelectedSubItemBrush(), e.GetBounds())
             ' The 4 px strip at X = 0 is filled after the full background so it stays on top. The
             ' order of the two fills matters.
-            e.GetGraphics().FillRectangle(BrushPalette.GetBrush01(), 0, e.GetBounds().Y, 4, e.GetBounds().Height)
+            e.GetGraphics().FillRectangle(BrushPalette.GetMarkerBrush(), 0, e.GetBounds().Y, 4, e.GetBounds().Height)
         ElseIf e.GetState() = ItemState.Hover Then
-            e.GetGraphics().FillRectangle(BrushPalette.GetBrush04(), e.GetBounds())
+            e.GetGraphics().FillRectangle(BrushPalette.GetHoveredSubItemBrush(), e.GetBounds())
         End If
 
         ' Image.

@@ -11,7 +11,7 @@ Friend NotInheritable Class DividedLabel
         e.GetGraphics().Clear(BackColor)
         ' Integer division: a height of 21 puts the line at y = 10.
         Dim halfHeight As Integer = Height \ 2
-        e.GetGraphics().DrawLine(PenPalette.GetPen08(), 0, halfHeight, Width, halfHeight)
+        e.GetGraphics().DrawLine(PenPalette.GetDividerPen(), 0, halfHeight, Width, halfHeight)
 
         If Enabled Then
             TextRenderer.DrawText(e.GetGraphics(), Text, Font, e.GetBounds(), ThemeColors.IndigoMuted(), BackColor, e.GetTextFlags())

@@ -14,7 +14,7 @@ Friend NotInheritable Class FlatToolStripRenderer
 
     Public Overrides Sub PaintSeparator(ByVal e As System.Windows.Forms.ToolStripSeparatorRenderEventArgs)
         Dim contentRect = e.Item.ContentRectangle
-        e.Graphics.DrawLine(PenPalette.GetPen17(), contentRect.X, contentRect.Y, contentRect.Right, contentRect.Y)
+        e.Graphics.DrawLine(PenPalette.GetSeparatorPen(), contentRect.X, contentRect.Y, contentRect.Right, contentRect.Y)
     End Sub
 
     Public Overrides Sub PaintArrow(ByVal e As System.Windows.Forms.ToolStripArrowRenderEventArgs)
@@ -27,9 +27,9 @@ Friend NotInheritable Class FlatToolStripRenderer
 
     Public Overrides Sub PaintItemBackground(ByVal e As System.Windows.Forms.ToolStripItemRenderEventArgs)
         If e.Item.Enabled AndAlso e.Item.Selected Then
-            e.Graphics.FillRectangle(BrushPalette.GetBrush09(), e.Item.ContentRectangle)
+            e.Graphics.FillRectangle(BrushPalette.GetPressedBrush(), e.Item.ContentRectangle)
         Else
-            e.Graphics.FillRectangle(BrushPalette.GetBrush11(), e.Item.ContentRectangle)
+            e.Graphics.FillRectangle(BrushPalette.GetMenuItemBrush(), e.Item.ContentRectangle)
         End If
     End Sub
 

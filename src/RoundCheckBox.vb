@@ -17,9 +17,9 @@ Friend NotInheritable Class RoundCheckBox
         Dim borderPath As GraphicsPath = RoundedPathFactory.CreateRoundedPath(borderRect, 1.0F, CornerFlags.All)
 
         If Enabled Then
-            e.GetGraphics().FillPath(BrushPalette.GetBrush08(), borderPath)
+            e.GetGraphics().FillPath(BrushPalette.GetHighlightBrush(), borderPath)
         Else
-            e.GetGraphics().FillPath(BrushPalette.GetBrush22(), borderPath)
+            e.GetGraphics().FillPath(BrushPalette.GetDisabledBoxBrush(), borderPath)
         End If
 
         ' Content goes on after the fill and before the outline, so the outline is drawn on top of
@@ -38,13 +38,13 @@ Friend NotInheritable Class RoundCheckBox
 
             ' Any state other than Normal, such as hover or pressed, gets the highlight pen.
             If e.GetState() = ItemState.Normal Then
-                e.GetGraphics().DrawPath(PenPalette.GetPen06(), borderPath)
+                e.GetGraphics().DrawPath(PenPalette.GetOutlinePen(), borderPath)
             Else
-                e.GetGraphics().DrawPath(PenPalette.GetPen05(), borderPath)
+                e.GetGraphics().DrawPath(PenPalette.GetHighlightPen(), borderPath)
             End If
 
         Else
-            e.GetGraphics().DrawPath(PenPalette.GetPen11(), borderPath)
+            e.GetGraphics().DrawPath(PenPalette.GetInactivePen(), borderPath)
         End If
 
         borderPath.Dispose()
@@ -61,7 +61,7 @@ Friend NotInheritable Class RoundCheckBox
             Dim fillBoxRect As Rectangle = e.GetBounds()
             ' Insets 3 px on every side: a 16×16 box becomes 10×10.
             fillBoxRect.Inflate(-3, -3)
-            e.GetGraphics().FillRectangle(BrushPalette.GetBrush05(), fillBoxRect)
+            e.GetGraphics().FillRectangle(BrushPalette.GetCheckMarkBrush(), fillBoxRect)
         End If
 
         ' Draw the text
@@ -79,7 +79,7 @@ Friend NotInheritable Class RoundCheckBox
         ElseIf CheckState = CheckState.Indeterminate Then
             Dim fillBoxRect As Rectangle = e.GetBounds()
             fillBoxRect.Inflate(-3, -3)
-            e.GetGraphics().FillRectangle(BrushPalette.GetBrush14(), fillBoxRect)
+            e.GetGraphics().FillRectangle(BrushPalette.GetDisabledCheckMarkBrush(), fillBoxRect)
         End If
 
         ' Draw the text

@@ -29,12 +29,12 @@ Friend NotInheritable Class ToggleIndicator
 
         If Enabled Then
             If e.GetState() = ItemState.Normal Then
-                e.GetGraphics().DrawPath(PenPalette.GetPen06(), borderPath)
+                e.GetGraphics().DrawPath(PenPalette.GetOutlinePen(), borderPath)
             Else
-                e.GetGraphics().DrawPath(PenPalette.GetPen05(), borderPath)
+                e.GetGraphics().DrawPath(PenPalette.GetHighlightPen(), borderPath)
             End If
         Else
-            e.GetGraphics().DrawPath(PenPalette.GetPen09(), borderPath)
+            e.GetGraphics().DrawPath(PenPalette.GetFocusPen(), borderPath)
         End If
 
         borderPath.Dispose()

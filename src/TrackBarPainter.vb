@@ -67,7 +67,7 @@ Friend NotInheritable Class TrackBarPainter
 
             For i = 0 To e.TickPositions().Length - 1
                 tickX = e.TickPositions()(i)
-                e.Graphics.DrawLine(PenPalette.GetPen09(), tickX, tickBand.Y, tickX, tickBand.Bottom)
+                e.Graphics.DrawLine(PenPalette.GetFocusPen(), tickX, tickBand.Y, tickX, tickBand.Bottom)
             Next
 
             ' These two lines mark the thumb centre at its first and last positions. For
@@ -76,20 +76,20 @@ Friend NotInheritable Class TrackBarPainter
             Dim center1 As Integer = e.ChannelBounds.X + e.ThumbBounds.Size.Width \ 2
             Dim center2 As Integer = e.ChannelBounds.Right - e.ThumbBounds.Size.Width \ 2
 
-            e.Graphics.DrawLine(PenPalette.GetPen08(), center1, tickBand.Y, center1, tickBand.Bottom)
-            e.Graphics.DrawLine(PenPalette.GetPen08(), center2, tickBand.Y, center2, tickBand.Bottom)
+            e.Graphics.DrawLine(PenPalette.GetDividerPen(), center1, tickBand.Y, center1, tickBand.Bottom)
+            e.Graphics.DrawLine(PenPalette.GetDividerPen(), center2, tickBand.Y, center2, tickBand.Bottom)
         Else
             e.Graphics.ExcludeClip(New Rectangle(e.ThumbBounds.X - 2, 0, e.ThumbBounds.Width + 4, Height))
             For i = 0 To e.TickPositions().Length - 1
                 tickY = e.TickPositions()(i)
-                e.Graphics.DrawLine(PenPalette.GetPen09(), tickBand.X, tickY, tickBand.Right, tickY)
+                e.Graphics.DrawLine(PenPalette.GetFocusPen(), tickBand.X, tickY, tickBand.Right, tickY)
             Next
 
             Dim topTickMiddle As Integer = e.ChannelBounds.Y + e.ThumbBounds.Size.Height \ 2
             Dim bottomTickMiddle As Integer = e.ChannelBounds.Bottom - e.ThumbBounds.Size.Height \ 2
 
-            e.Graphics.DrawLine(PenPalette.GetPen09(), tickBand.X, topTickMiddle, tickBand.Right, topTickMiddle)
-            e.Graphics.DrawLine(PenPalette.GetPen09(), tickBand.X, bottomTickMiddle, tickBand.Right, bottomTickMiddle)
+            e.Graphics.DrawLine(PenPalette.GetFocusPen(), tickBand.X, topTickMiddle, tickBand.Right, topTickMiddle)
+            e.Graphics.DrawLine(PenPalette.GetFocusPen(), tickBand.X, bottomTickMiddle, tickBand.Right, bottomTickMiddle)
         End If
 
         ' The clip is reset here, or the channel and thumb drawn next would be cut by the excluded
@@ -100,13 +100,13 @@ Friend NotInheritable Class TrackBarPainter
     Private Sub DrawChannel(ByVal e As ButtonPaintEventArgs)
         ' must paint the thumb-free space with non-transparent color,
         ' otherwise it would be not smooth when being moved
-        e.Graphics.FillRectangle(BrushPalette.GetBrush15(), e.ChannelBounds)
+        e.Graphics.FillRectangle(BrushPalette.GetFieldBrush(), e.ChannelBounds)
 
         If Me.Enabled Then
             ' Paint channel using gradient
             GradientPainter.FillGradientRectangle(e.Graphics, e.SelectedBounds, ThemeColors.DeepBlue, ThemeColors.BrightBlue, 0.0F)
         Else
-            e.Graphics.FillRectangle(BrushPalette.GetBrush09(), e.SelectedBounds)
+            e.Graphics.FillRectangle(BrushPalette.GetPressedBrush(), e.SelectedBounds)
         End If
     End Sub
 
@@ -143,7 +143,7 @@ Friend NotInheritable Class TrackBarPainter
         e.Graphics.ResetClip()
         ' Paint outline border
         e.Graphics.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
-        e.Graphics.DrawPath(PenPalette.GetPen10(), thumbPath)
+        e.Graphics.DrawPath(PenPalette.GetThumbPen(), thumbPath)
         thumbPath.Dispose()
     End Sub
 

@@ -59,7 +59,7 @@ Friend NotInheritable Class ColoredBackgroundPainter
             ' bounds.
             GradientPainter.FillGradientRectangle(e.GetGraphics(), e.GetBounds(), ThemeColors.DeepBlue(), ThemeColors.BrightBlue(), 0.0F)
         Else
-            e.GetGraphics().FillRectangle(BrushPalette.GetBrush09(), e.GetBounds())
+            e.GetGraphics().FillRectangle(BrushPalette.GetPressedBrush(), e.GetBounds())
         End If
     End Sub
 End Class
@@ -340,9 +340,9 @@ Public Class ThemedForm
             If MaximizeBox Then
                 Select Case e.GetMaximizeState()
                     Case ItemState.Pressed
-                        e.GetGraphics().FillRectangle(BrushPalette.GetBrush09(), e.GetMaximizeBounds())
+                        e.GetGraphics().FillRectangle(BrushPalette.GetPressedBrush(), e.GetMaximizeBounds())
                     Case ItemState.Hover
-                        e.GetGraphics().FillRectangle(BrushPalette.GetBrush08(), e.GetMaximizeBounds())
+                        e.GetGraphics().FillRectangle(BrushPalette.GetHighlightBrush(), e.GetMaximizeBounds())
                 End Select
             End If
             Dim maximizeGlyph As CaptionGlyph = CaptionGlyph.Maximize
@@ -361,9 +361,9 @@ Public Class ThemedForm
             If MinimizeBox Then
                 Select Case e.GetMinimizeState()
                     Case ItemState.Pressed
-                        e.GetGraphics().FillRectangle(BrushPalette.GetBrush09(), e.GetMinimizeBounds())
+                        e.GetGraphics().FillRectangle(BrushPalette.GetPressedBrush(), e.GetMinimizeBounds())
                     Case ItemState.Hover
-                        e.GetGraphics().FillRectangle(BrushPalette.GetBrush08(), e.GetMinimizeBounds())
+                        e.GetGraphics().FillRectangle(BrushPalette.GetHighlightBrush(), e.GetMinimizeBounds())
                 End Select
             End If
             Dim rectMinimize As Rectangle = e.GetMinimizeBounds()
@@ -381,9 +381,9 @@ Public Class ThemedForm
         If e.ShowsControlBox() Then
             Select Case e.GetCloseState()
                 Case ItemState.Pressed
-                    e.GetGraphics().FillRectangle(BrushPalette.GetBrush20(), e.GetCloseBounds())
+                    e.GetGraphics().FillRectangle(BrushPalette.GetClosePressedBrush(), e.GetCloseBounds())
                 Case ItemState.Hover
-                    e.GetGraphics().FillRectangle(BrushPalette.GetBrush21(), e.GetCloseBounds())
+                    e.GetGraphics().FillRectangle(BrushPalette.GetCloseHoverBrush(), e.GetCloseBounds())
             End Select
             Dim rectClose As Rectangle = e.GetCloseBounds()
             rectClose.Inflate(-9, -9)
@@ -558,9 +558,9 @@ Friend NotInheritable Class RoundedBorderPainter
         ' Anti-aliasing is switched on only after the fill, so it affects just the outline.
         e.Graphics.SmoothingMode = SmoothingMode.AntiAlias
         If Enabled Then
-            e.Graphics.DrawPath(PenPalette.GetPen05(), path)
+            e.Graphics.DrawPath(PenPalette.GetHighlightPen(), path)
         Else
-            e.Graphics.DrawPath(PenPalette.GetPen11(), path)
+            e.Graphics.DrawPath(PenPalette.GetInactivePen(), path)
         End If
         ' The path is created on every paint and released here.
         path.Dispose()
@@ -681,15 +681,15 @@ Friend NotInheritable Class ArrowButtonPainter
         ' painted over them.
         Select Case e.GetUpState()
             Case ItemState.Pressed
-                e.GetGraphics().FillRectangle(BrushPalette.GetBrush09(), e.GetUpBounds())
+                e.GetGraphics().FillRectangle(BrushPalette.GetPressedBrush(), e.GetUpBounds())
             Case ItemState.Hover
-                e.GetGraphics().FillRectangle(BrushPalette.GetBrush08(), e.GetUpBounds())
+                e.GetGraphics().FillRectangle(BrushPalette.GetHighlightBrush(), e.GetUpBounds())
         End Select
         Select Case e.GetDownState()
             Case ItemState.Pressed
-                e.GetGraphics().FillRectangle(BrushPalette.GetBrush09(), e.GetDownBounds())
+                e.GetGraphics().FillRectangle(BrushPalette.GetPressedBrush(), e.GetDownBounds())
             Case ItemState.Hover
-                e.GetGraphics().FillRectangle(BrushPalette.GetBrush08(), e.GetDownBounds())
+                e.GetGraphics().FillRectangle(BrushPalette.GetHighlightBrush(), e.GetDownBounds())
         End Select
         If Enabled Then
             DrawEnabled(e)
@@ -722,12 +722,12 @@ Friend NotInheritable Class ArrowButtonPainter
         e.Graphics.Clear(Me.BackColor)
         Dim rect As Rectangle = New Rectangle(0, 0, Width - 1, Height - 1)
         Dim path As GraphicsPath = RoundedPathFactory.CreateRoundedPath(CType(rect, RectangleF), 1.0F, CornerFlags.All)
-        e.Graphics.FillPath(BrushPalette.GetBrush15(), path)
+        e.Graphics.FillPath(BrushPalette.GetFieldBrush(), path)
         e.Graphics.SmoothingMode = SmoothingMode.AntiAlias
         If Focused Then
-            e.Graphics.DrawPath(PenPalette.GetPen09(), path)
+            e.Graphics.DrawPath(PenPalette.GetFocusPen(), path)
         Else
-            e.Graphics.DrawPath(PenPalette.GetPen11(), path)
+            e.Graphics.DrawPath(PenPalette.GetInactivePen(), path)
         End If
         path.Dispose()
     End Sub
