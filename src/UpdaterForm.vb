@@ -296,8 +296,8 @@ Public NotInheritable Class UpdaterForm
         Finally
             _syncingScroll = False
         End Try
-        ' This runs after the guard is released, or the sync would return at once. The posted
-        ' scroll may not be applied yet.
+        ' This runs after the guard is released, or the sync would return at once. ScrollLines
+        ' sends the scroll, so the sync reads the new first line.
         SyncLogScrollBar()
     End Sub
 
