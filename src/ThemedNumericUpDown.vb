@@ -7,8 +7,8 @@ Imports System.Runtime.InteropServices
 ''' Provides a base implementation for a numeric up-down control that paints its own non client area.
 ''' </summary>
 Friend MustInherit Class ThemedNumericUpDown : Inherits NumericUpDown
-	Public MustOverride Shadows Sub Paint(ByVal e As ArrowPaintArgs)
-	Public MustOverride Shadows Sub Paint(ByVal e As CustomPaintEventArgs)
+	Public MustOverride Sub PaintArrowButtons(ByVal e As ArrowPaintArgs)
+	Public MustOverride Sub PaintBorder(ByVal e As CustomPaintEventArgs)
 
 	' Fields
 	Private _itemPadding As Padding
@@ -146,7 +146,7 @@ Friend MustInherit Class ThemedNumericUpDown : Inherits NumericUpDown
 		' Limit the painting to the arrows.
 		g.SetClip(clip)
 		' Pass graphics and rectangles to renderer
-		Me.Paint(New ArrowPaintArgs(g, upState, downState, windowRect, upRect, downRect, clip))
+		Me.PaintArrowButtons(New ArrowPaintArgs(g, upState, downState, windowRect, upRect, downRect, clip))
 		' Render the graphics by BufferedGraphics
 		buffer.Render()
 		' Clean up the BufferedGraphics
@@ -164,7 +164,7 @@ Friend MustInherit Class ThemedNumericUpDown : Inherits NumericUpDown
 		' Limit the painting to the given part of the frame.
 		g.SetClip(bounds)
 		' Pass graphics and rectangles to renderer
-		Me.Paint(New CustomPaintEventArgs(g, bounds, Me.GetContentRectangle()))
+		Me.PaintBorder(New CustomPaintEventArgs(g, bounds, Me.GetContentRectangle()))
 		' Render the graphics by BufferedGraphics
 		buffer.Render()
 		' Clean up the BufferedGraphics

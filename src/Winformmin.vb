@@ -675,7 +675,7 @@ Friend NotInheritable Class ArrowButtonPainter
         BackColor = ThemeColors.DeepNight()
         ItemPadding = New Padding(4, 3, 4, 3)
     End Sub
-    Public Overrides Sub Paint(e As ArrowPaintArgs)
+    Public Overrides Sub PaintArrowButtons(e As ArrowPaintArgs)
         e.GetGraphics().Clear(ThemeColors.DeepNight())
         ' The hover and pressed backgrounds go down before the arrows, so the arrows are always
         ' painted over them.
@@ -718,7 +718,7 @@ Friend NotInheritable Class ArrowButtonPainter
     ''' This is the field frame: a fill and an outline on a 1-pixel rounded path. The outline uses a
     ''' different pen while focused.
     ''' </summary>
-    Public Overrides Sub Paint(e As CustomPaintEventArgs)
+    Public Overrides Sub PaintBorder(e As CustomPaintEventArgs)
         e.Graphics.Clear(Me.BackColor)
         Dim rect As Rectangle = New Rectangle(0, 0, Width - 1, Height - 1)
         Dim path As GraphicsPath = RoundedPathFactory.CreateRoundedPath(CType(rect, RectangleF), 1.0F, CornerFlags.All)
